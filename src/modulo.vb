@@ -687,7 +687,7 @@ fin:
         temp = ch_value(2)
         'en 1000 lo maximo es 999
         If IR_com(0) > 0 Then
-            temp = COMM_Get_CH_Value(COMMS_ENUM.COMM_IR0, 0)
+            temp = ExtComms.COMM_Get_CH_Value(COMMS_ENUM.COMM_IR0, 0)
         End If
         ' Readings of 1000 or more show "---".
         If temp < 1000 Then

@@ -29,6 +29,7 @@ Module state_machine
         ST_WAIT         '3
         ST_RECORD       '4
         ST_SPRING_TEST  '5
+        ST_TEST_START = ST_RECORD 'Samples are stored from the first recorded lap on
     End Enum
 
     Public status_record As ST_REC
@@ -102,11 +103,11 @@ Module state_machine
 
         ' Timer restarts at midnight. A value far below the stored one resets the reference
         ' instead of blocking every call.
-        If (Timer < ultimo_ensayo - 100) Then ultimo_ensayo = CSng(Timer) 'Midnight
+        If (DateAndTime.Timer < ultimo_ensayo - 100) Then ultimo_ensayo = CSng(DateAndTime.Timer) 'Midnight
         ' Presses less than 0.4 s apart are ignored.
-        If (Timer < ultimo_ensayo + 0.4) Then Exit Sub 'Too fast consecutive calls
+        If (DateAndTime.Timer < ultimo_ensayo + 0.4) Then Exit Sub 'Too fast consecutive calls
 
-        ultimo_ensayo = CSng(Timer)
+        ultimo_ensayo = CSng(DateAndTime.Timer)
         ' The question about a missing device is asked only once per run.
         Static ya_pregunto As Boolean
 
@@ -135,7 +136,7 @@ Module state_machine
             test_sensor_length = sensor_length
             NextFileName()
 
-            ultimo_ensayo = CSng(Timer)
+            ultimo_ensayo = CSng(DateAndTime.Timer)
 
             frmMain.estado.Panels(2).Text = msg(96)
 
@@ -294,7 +295,7 @@ Module state_machine
 
         If enable_detect_estable_speed = 0 Then
             estable_speed = True
-        ElseIf Timer > time_to_wait + 5 Then
+        ElseIf DateAndTime.Timer > time_to_wait + 5 Then
             estable_speed = True
         End If
 
@@ -308,7 +309,7 @@ Module state_machine
 
         Select Case status_record
             Case ST_REC.ST_WAIT
-                If (loops_to_wait = 0 And Timer > time_to_wait) And (estable_speed Or Not wait_stable_speed) Then
+                If (loops_to_wait = 0 And DateAndTime.Timer > time_to_wait) And (estable_speed Or Not wait_stable_speed) Then
                     loops_to_wait = curr_step.record_cycles
                     status_record = ST_REC.ST_RECORD
                 End If
@@ -364,7 +365,7 @@ Module state_machine
             UpdateSpeed(curr_step.speed)
             estable_speed = False
             loops_to_wait = curr_step.wait_cycles
-            time_to_wait = Timer + 2
+            time_to_wait = DateAndTime.Timer + 2
             prev_max_peak_speed = 0
             ' wait_cycles of 0 or less behaves like 1.
             If loops_to_wait < 1 Then loops_to_wait = 1
