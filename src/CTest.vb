@@ -742,7 +742,13 @@ Public Class CTest
 
         myFile.Close()
         frmMain.cargando = False
-        UpdateGrid()
+        ' Analysed as LoadTest analyses a file that was not processed yet.
+        ProcessSTturns(CStr(m.Cells("multi").Value))
+        old_ApplyFiltersToTest()
+        AnalizarMaxMinTest()
+        old_AnalyzeTest()
+        CalculateInterpolationPFV(0)
+        CalculateInterpolationPFV(1)
         Reset_Zoom()
 
     End Sub
@@ -889,13 +895,14 @@ no_tant_fum_fum:
         FilePut(1, "#")
         For test_count = 0 To frmMain.grd.RowCount - 1
             row = frmMain.grd.Rows(test_count)
+            current_test = test_count
             GetTest()
 
             channel_num = 0
             For j = 0 To 2
                 test_length = row.Cells("length").Value
                 For i = 0 To test_length - 1
-                    FilePut(1, channels(i, channel_num))
+                    FilePut(1, at.channels(i, channel_num))
                 Next i
                 channel_num += 1
             Next j
@@ -916,6 +923,7 @@ no_tant_fum_fum:
         Dim old_mode__ As Integer = modo
         Dim old_Average As Boolean = Average
         Dim old_stretch As Boolean = stretch
+        modo = mode.FV
         Average = True
         stretch = True
         DrawGraphs(Nothing, Nothing, Doc.current_test)
@@ -936,7 +944,7 @@ no_tant_fum_fum:
         For f = 1 To MAX_INTERP
             If vueltas_pos(curr_subtest - 1, f) > 0 Then
                 speeds(f) = ToUserUnits(mSpeed(curr_subtest - 1, f) / vueltas_pos(curr_subtest - 1, f), UT.VEL)
-                fuerzas(f) = mForce(curr_subtest, f) / vueltas_pos(curr_subtest, f)
+                fuerzas(f) = mForce(curr_subtest - 1, f) / vueltas_pos(curr_subtest - 1, f)
             End If
         Next f
 

@@ -22,6 +22,8 @@ Public Class frmMain
         OpenPort(puerto)
         CargarINIspeed_data()
         cargando = False
+        Dim fichero As String = Replace(Command(), Chr(34), "")
+        If LCase(Strings.Right(fichero, 5)) = ".shkx" Then OpenTestFile(fichero)
         ReDrawAll()
     End Sub
 
@@ -103,6 +105,116 @@ Public Class frmMain
             ReadFifo()
         End While
         CheckConnection()
+    End Sub
+
+    ''' <summary>
+    ''' CTest splits paths at "\", so they are handed on in that form.
+    ''' </summary>
+    Public Sub OpenTestFile(ByVal fichero As String)
+        fichero = Replace(fichero, "/", "\")
+        doc_AddTest(fichero)
+        at.LoadTest(fichero)
+    End Sub
+
+    ''' <summary>
+    ''' ImportTest adds the grid row of the new test itself, as row total_tests; its results reach
+    ''' the grid once the row is counted.
+    ''' </summary>
+    Public Sub ImportTestFile(ByVal fichero As String)
+        at = New CTest("")
+        cTests.Add(at)
+        at.ImportTest(Replace(fichero, "/", "\"))
+        total_tests = cTests.Count
+        at.UpdateGrid()
+    End Sub
+
+    ''' <summary>
+    ''' The row of the grid's current cell becomes the current test; False when there is none.
+    ''' </summary>
+    Private Function SelectRow() As Boolean
+        If grd.CurrentRow Is Nothing Then Return False
+        current_test = grd.CurrentRow.Index
+        GetTest()
+        Return True
+    End Function
+
+    Private Function AskFile(ByVal dlg As FileDialog, ByVal filtro As String) As Boolean
+        dlg.Filter = filtro
+        dlg.InitialDirectory = CurDir()
+        Return dlg.ShowDialog() = DialogResult.OK
+    End Function
+
+    Private Sub mnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnOpen.Click
+        Dim dlg As New OpenFileDialog With {.Multiselect = True}
+        If Not AskFile(dlg, "Test files (*.shkx)|*.shkx") Then Exit Sub
+        For Each fichero As String In dlg.FileNames
+            OpenTestFile(fichero)
+        Next
+        ReDrawAll()
+    End Sub
+
+    Private Sub mnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnImport.Click
+        Dim dlg As New OpenFileDialog
+        If Not AskFile(dlg, "CSV (*.csv)|*.csv") Then Exit Sub
+        ImportTestFile(dlg.FileName)
+        ReDrawAll()
+    End Sub
+
+    Private Sub mnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnSave.Click
+        If SelectRow() Then at.SaveTestFile()
+    End Sub
+
+    Private Sub mnSaveMulti_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnSaveMulti.Click
+        If SelectRow() Then at.SaveTestFile_MULTI()
+    End Sub
+
+    Private Sub mnExportExcel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnExportExcel.Click
+        Dim dlg As New SaveFileDialog
+        If SelectRow() AndAlso AskFile(dlg, "CSV (*.csv)|*.csv") Then at.ExportExcel(dlg.FileName)
+    End Sub
+
+    Private Sub mnExportSpeed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnExportSpeed.Click
+        Dim dlg As New SaveFileDialog
+        If SelectRow() AndAlso AskFile(dlg, "Text (*.txt)|*.txt") Then at.ExportSpeed(dlg.FileName)
+    End Sub
+
+    Private Sub mnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnRemove.Click
+        If SelectRow() AndAlso at.CheckChanges(current_test) Then at.Remove_Test()
+        LoadSpeedCombo()
+    End Sub
+
+    Private Sub mnRemoveAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnRemoveAll.Click
+        RemoveAll()
+    End Sub
+
+    Private Sub mnComments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnComments.Click
+        If Not SelectRow() Then Exit Sub
+        Dim f As New frmComments
+        f.txtComments.Text = CStr(grd.Rows(current_test).Cells("comments").Value)
+        If f.ShowDialog() <> DialogResult.OK Then Exit Sub
+        grd.Rows(current_test).Cells("comments").Value = f.txtComments.Text
+        grd.Rows(current_test).Cells("changed").Value = "*"
+    End Sub
+
+    Private Sub mnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnExit.Click
+        Close()
+    End Sub
+
+    ''' <summary>
+    ''' A renamed test keeps its first name in nombre_antiguo, the file that SaveTestFile replaces.
+    ''' </summary>
+    Private Sub grd_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles grd.CellBeginEdit
+        If grd.Columns(e.ColumnIndex).Name <> "name" Or Not SelectRow() Then Exit Sub
+        If at.nombre_antiguo = "" Then at.nombre_antiguo = CStr(grd.CurrentCell.Value)
+    End Sub
+
+    Private Sub grd_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grd.CellEndEdit
+        If grd.Columns(e.ColumnIndex).Name = "name" Or grd.Columns(e.ColumnIndex).Name = "comments" Then grd.Rows(e.RowIndex).Cells("changed").Value = "*"
+    End Sub
+
+    Private Sub grd_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grd.CurrentCellChanged
+        If cargando Then Exit Sub
+        If SelectRow() Then LoadSpeedCombo()
     End Sub
 
 End Class

@@ -78,12 +78,13 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Calls job every 50 ms, also while a modal dialog runs, until it returns True.
+    ''' Calls job every 50 ms, also while a modal dialog runs, until it returns True or 30 s pass.
     ''' </summary>
     Public Sub Later(ByVal job As Func(Of Boolean))
         Dim t As New Timer With {.Interval = 50}
+        Dim until As Date = Now.AddSeconds(30)
         AddHandler t.Tick, Sub()
-                               If job() Then t.Stop()
+                               If Now > until OrElse job() Then t.Stop()
                            End Sub
         t.Start()
     End Sub

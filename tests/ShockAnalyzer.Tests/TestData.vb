@@ -1,0 +1,50 @@
+''' <summary>
+''' Test files that the tests make, in a folder of their own under the temporary folder.
+''' </summary>
+Public Module TestData
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "ShockAnalyzerTests")
+
+    ''' <summary>
+    ''' A CSV in ImportTest's form: two subtests of three laps, the second twice as fast, with a
+    ''' rebound force twice the compression force at the same speed.
+    ''' </summary>
+    Public Function MakeCsv(ByVal name As String, Optional ByVal hz1 As Double = 1.0) As String
+        Directory.CreateDirectory(Folder)
+        Dim fichero As String = Path.Combine(Folder, name & ".csv")
+        Dim sb As New Text.StringBuilder("t;pos;force;multi;offset_force;" & vbCrLf)
+        Dim phase As Double
+        For i As Integer = 0 To 9999
+            Dim hz As Double = If(i < 5000, hz1, 2 * hz1)
+            phase += 2 * Math.PI * hz * 0.001
+            ' The program reads speed as minus the change of position.
+            Dim v As Double = 20 * 2 * Math.PI * hz * Math.Sin(phase)
+            Dim force As Double = If(v > 0, 0.4, 0.2) * v
+            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.000};{1:0.00};{2:0.00};3,3;0;", i * 0.001, 60 + 20 * Math.Cos(phase), force))
+        Next
+        File.WriteAllText(fichero, sb.ToString())
+        Return fichero
+    End Function
+
+    ''' <summary>
+    ''' Removes every test of the grid, answering No to any question about saving.
+    ''' </summary>
+    Public Sub Clear()
+        For Each r As DataGridViewRow In Main.grd.Rows
+            r.Cells("changed").Value = ""
+        Next
+        RemoveAll()
+        subtest_filter = -1
+    End Sub
+
+    ''' <summary>
+    ''' Imports a CSV made by MakeCsv and returns its name.
+    ''' </summary>
+    Public Function Imported(ByVal name As String, Optional ByVal hz1 As Double = 1.0) As String
+        Main.ImportTestFile(MakeCsv(name, hz1))
+        Return name
+    End Function
+
+    Public Function Cell(ByVal row As Integer, ByVal column As String) As String
+        Return CStr(Main.grd.Rows(row).Cells(column).Value)
+    End Function
+End Module
