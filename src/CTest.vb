@@ -742,8 +742,10 @@ Public Class CTest
 
         myFile.Close()
         frmMain.cargando = False
-        ' Analysed as LoadTest analyses a file that was not processed yet.
+        ' Analysed as LoadTest analyses a file that was not processed yet; the first pass finds
+        ' the centre that a file's center line gives, so that the filtered position is centred.
         ProcessSTturns(CStr(m.Cells("multi").Value))
+        AnalizarMaxMinTest()
         old_ApplyFiltersToTest()
         AnalizarMaxMinTest()
         old_AnalyzeTest()
