@@ -371,7 +371,7 @@ Module view
 
             ' With stretch, the scale follows the first ";" field of the current test's
             ' cadena_maxspeed. A zero or non-numeric field keeps the computed scale.
-            If frmMain.grd.Rows.Count > 0 And stretch Then
+            If frmMain.grd.Rows.Count > 0 And stretch And at IsNot Nothing Then
                 Dim st As String
                 st = at.cadena_maxspeed
                 Dim leido As Single = Val(parse(st, ";"))

@@ -212,6 +212,123 @@ Public Class frmMain
         If grd.Columns(e.ColumnIndex).Name = "name" Or grd.Columns(e.ColumnIndex).Name = "comments" Then grd.Rows(e.RowIndex).Cells("changed").Value = "*"
     End Sub
 
+    ''' <summary>
+    ''' The graph mode follows the option buttons, in the order of the mode enum.
+    ''' </summary>
+    Private Sub optX_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optX_FP.CheckedChanged, optX_FVP.CheckedChanged, optX_FV.CheckedChanged, optX_FPT.CheckedChanged, optX_FVT.CheckedChanged, optX_PFV.CheckedChanged
+        If Not sender.Checked Then Exit Sub
+        modo = Array.IndexOf(New RadioButton() {optX_FP, optX_FVP, optX_FV, optX_FPT, optX_FVT, optX_PFV}, sender)
+        Redraw()
+    End Sub
+
+    Private Sub chkAverage_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkAverage.CheckedChanged
+        Average = chkAverage.Checked
+        Redraw()
+    End Sub
+
+    Private Sub chkWidth_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkWidth.CheckedChanged
+        stretch = chkWidth.Checked
+        Redraw()
+    End Sub
+
+    Private Sub chkCompensate_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCompensate.CheckedChanged
+        comp_spring = IIf(chkCompensate.Checked, 1, 0)
+        Redraw()
+    End Sub
+
+    Private Sub chkInvert_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkInvert.CheckedChanged
+        invert_cell = IIf(chkInvert.Checked, 1, 0)
+        Redraw()
+    End Sub
+
+    Private Sub chkMulticolor_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMulticolor.CheckedChanged
+        MultiSpeedColour = IIf(chkMulticolor.Checked, 1, 0)
+        mnMultiColor.Checked = chkMulticolor.Checked
+        Redraw()
+    End Sub
+
+    Private Sub mnMultiColor_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnMultiColor.CheckedChanged
+        chkMulticolor.Checked = mnMultiColor.Checked
+    End Sub
+
+    ' View reads these check boxes itself.
+    Private Sub chkViewed_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkAverageLoops.CheckedChanged, chkThermocouple.CheckedChanged, chkSpring.CheckedChanged
+        Redraw()
+    End Sub
+
+    Private Sub Redraw()
+        If Not cargando Then ReDrawAll()
+    End Sub
+
+    Private Sub cmbViewSpeed_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbViewSpeed.SelectedIndexChanged
+        If cargando Then Exit Sub
+        subtest_filter = cmbViewSpeed.SelectedIndex - 1
+        ReDrawAll()
+    End Sub
+
+    ''' <summary>
+    ''' A row's view box and its subtest ("n: laps", or "All" for -1) redraw at once.
+    ''' </summary>
+    Private Sub grd_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grd.CurrentCellDirtyStateChanged
+        If grd.CurrentCell.OwningColumn.Name = "view" Or grd.CurrentCell.OwningColumn.Name = "view_speed" Then grd.CommitEdit(DataGridViewDataErrorContexts.Commit)
+    End Sub
+
+    Private Sub grd_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grd.CellValueChanged
+        If cargando Or e.RowIndex < 0 Then Exit Sub
+        Select Case grd.Columns(e.ColumnIndex).Name
+            Case "view_speed"
+                subtest_filter = Val(grd.Rows(e.RowIndex).Cells("view_speed").Value) - 1
+                ReDrawAll()
+            Case "view"
+                ReDrawAll()
+        End Select
+    End Sub
+
+    Private Sub mnZoomIn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnZoomIn.Click
+        zoom_mas()
+    End Sub
+
+    Private Sub mnZoomOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnZoomOut.Click
+        zoom_menos()
+    End Sub
+
+    Private Sub mnZoomReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnZoomReset.Click
+        Reset_Zoom()
+        ReDrawAll()
+    End Sub
+
+    Private Sub graph_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseWheel
+        If e.Delta > 0 Then zoom_mas() Else zoom_menos()
+    End Sub
+
+    Private Sub graph_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseDown
+        moviendo = True
+        mouse_x = e.X : mouse_y = e.Y
+    End Sub
+
+    Private Sub graph_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseUp
+        moviendo = False
+    End Sub
+
+    ''' <summary>
+    ''' Dragging moves the graph by the offsets in data units; otherwise the cursor follows the
+    ''' mouse in the time modes.
+    ''' </summary>
+    Private Sub graph_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseMove
+        If Not moviendo Then
+            UpdateCursor(e.X)
+            Exit Sub
+        End If
+        If scaleX <> 0 Then offsetx += (e.X - mouse_x) / scaleX
+        If scale_cell <> 0 Then offsety += (e.Y - mouse_y) / scale_cell
+        mouse_x = e.X : mouse_y = e.Y
+        ReDrawAll()
+    End Sub
+
+    Private Sub graph_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles graph.Resize
+        Redraw()
+    End Sub
+
     Private Sub grd_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grd.CurrentCellChanged
         If cargando Then Exit Sub
         If SelectRow() Then LoadSpeedCombo()

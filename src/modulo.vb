@@ -827,6 +827,7 @@ fin:
             If xx = "FV" Then .optX_FV.Checked = True : modo = mode.FV
             If xx = "FPT" Then .optX_FPT.Checked = True : modo = mode.FPT
             If xx = "FVT" Then .optX_FVT.Checked = True : modo = mode.FVT
+            If xx = "PFV" Then .optX_PFV.Checked = True : modo = mode.PFV
             .chkAverage.Checked = Not Val(GetSetting(app_name, "main", "average", 0)) = 0
             .chkWidth.Checked = Not Val(GetSetting(app_name, "main", "adjust", 0)) = 0
             .chkThermocouple.Checked = Not Val(GetSetting(app_name, "main", "show_temp", 0)) = 0
@@ -964,6 +965,7 @@ fin:
             If .optX_FV.Checked Then s = "FV"
             If .optX_FPT.Checked Then s = "FPT"
             If .optX_FVT.Checked Then s = "FVT"
+            If .optX_PFV.Checked Then s = "PFV"
 
             ' If no option button is checked, "" is stored, and LoadConfig then keeps the current
             ' mode.

@@ -44,6 +44,22 @@ Public Module TestData
         Return name
     End Function
 
+    ''' <summary>
+    ''' Pixels of the main graph in the red of the first rows' force traces (the force labels add
+    ''' a few).
+    ''' </summary>
+    Public Function TracePixels() As Integer
+        Dim b As Bitmap = CType(Main.graph.Image, Bitmap)
+        Dim n As Integer
+        For x As Integer = 0 To b.Width - 1 Step 2
+            For y As Integer = 0 To b.Height - 1 Step 2
+                Dim c As Color = b.GetPixel(x, y)
+                If c.R > 150 And c.G < 130 And c.B < 130 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
     Public Function Cell(ByVal row As Integer, ByVal column As String) As String
         Return CStr(Main.grd.Rows(row).Cells(column).Value)
     End Function
