@@ -196,6 +196,14 @@ Public Class frmMain
         grd.Rows(current_test).Cells("changed").Value = "*"
     End Sub
 
+    Private Sub mnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnStart.Click, cmdStart.Click
+        BotonPulsado()
+    End Sub
+
+    Private Sub mnMoveToPos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnMoveToPos.Click
+        MoveToPos()
+    End Sub
+
     Private Sub mnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnExit.Click
         Close()
     End Sub

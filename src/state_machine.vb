@@ -630,6 +630,7 @@ MsgBoxStyle.Critical, "Port not found")
 
     Public Sub MoveToPos()
         StartDataTransfer()
+        SendCommand(CMD_PWM, min_PWM)
         moving_up = 1
     End Sub
 

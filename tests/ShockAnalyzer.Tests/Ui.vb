@@ -6,6 +6,8 @@ Public Module Ui
     Private ReadOnly work As New System.Collections.Concurrent.BlockingCollection(Of Action)
     Private thread As Threading.Thread
     Private started As Boolean
+    ' Exceptions that reached the program's message loop, which would show the error dialog.
+    Private ReadOnly failures As New List(Of Exception)
 
     Public ReadOnly Property Main As frmMain
         Get
@@ -30,10 +32,12 @@ Public Module Ui
         Dim done As New Threading.ManualResetEvent(False)
         work.Add(Sub()
                      Try
+                         failures.Clear()
                          If Not started Then started = True : StartProgram()
                          body()
+                         If failures.Count > 0 Then Throw New AggregateException(failures)
                      Catch ex As Exception
-                         failure = ex
+                         failure = If(failures.Count = 0, ex, New AggregateException(failures.Prepend(ex)))
                      Finally
                          done.Set()
                      End Try
@@ -43,7 +47,8 @@ Public Module Ui
     End Sub
 
     Private Sub StartProgram()
-        Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
+        Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException)
+        AddHandler Application.ThreadException, Sub(sender, e) failures.Add(e.Exception)
         Try
             DeleteSetting(app_name)
         Catch
@@ -95,12 +100,16 @@ Public Module Ui
     ''' </summary>
     Public LastMessage As String
 
-    Public Function Press(ByVal text As String) As Boolean
+    Public Function Press(ByVal text As String, Optional ByVal saying As String = "") As Boolean
         For Each f As Form In Application.OpenForms
             If f Is Main Then Continue For
+            ' Mono's message box draws its text itself and keeps it in msgbox_text.
+            Dim text_field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim message As String = If(text_field Is Nothing, f.Text, CStr(text_field.GetValue(f)))
+            If Not message.Contains(saying) Then Continue For
             For Each c As Control In AllControls(f)
                 If TypeOf c Is Button AndAlso c.Visible AndAlso c.Text.Replace("&", "") = text Then
-                    LastMessage = String.Join(" ", AllControls(f).Where(Function(x) TypeOf x Is Label).Select(Function(x) x.Text))
+                    LastMessage = message
                     CType(c, Button).PerformClick()
                     Return True
                 End If
