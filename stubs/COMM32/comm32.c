@@ -21,7 +21,7 @@
 #define POT_MID 512.0        /* pot raw reading at mid stroke */
 #define POT_AMPLITUDE 200.0  /* crank radius in pot counts */
 #define MM_PER_COUNT 0.1     /* crank radius 20 mm */
-#define MAX_RPM 150.0        /* crank speed at PWM 1023 */
+#define MAX_RPM 300.0        /* crank speed at PWM 1023 */
 #define AMBIENT 20.0
 
 typedef struct { float v[3]; } sample_t;
@@ -78,7 +78,7 @@ static void step(void) {
 
     temperature += (fabs(damper * v) * 4e-6 - (temperature - AMBIENT) * 0.002) * dt;
 
-    live.v[0] = (float)floor(POT_MID + x_counts + noise(0.6) + 0.5);
+    live.v[0] = (float)floor(POT_MID + x_counts + noise(0.2) + 0.5);
     live.v[1] = (float)floor(LC_ZERO + force * LC_COUNTS_PER_KG + noise(20) + 0.5);
     live.v[2] = (float)(temperature + tc_offset);
 

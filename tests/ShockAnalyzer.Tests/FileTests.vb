@@ -68,11 +68,12 @@ Public Class FileTests
                    Imported("MULTI_B", 1.5)
                    Main.grd.CurrentCell = Main.grd.Rows(0).Cells("name")
                    Dim second As Single = CType(cTests(2), CTest).channels(0, 0)
-                   Dim header As String = at.GetHeaderBlock()
                    Main.mnSaveMulti.PerformClick()
                    Dim bytes = File.ReadAllBytes(Path.Combine(TestData.Folder, "MULTI_A_MULTI.shkx"))
-                   Assert.Equal(header.Length + 1 + 3 * 4 * 20000, bytes.Length)
-                   Assert.Equal(second, BitConverter.ToSingle(bytes, header.Length + 1 + 3 * 4 * 10000))
+                   ' The header, "#", then three channels of each row's samples.
+                   Dim data As Integer = bytes.Length - 3 * 4 * 20000
+                   Assert.Equal(CByte(Asc("#")), bytes(data - 1))
+                   Assert.Equal(second, BitConverter.ToSingle(bytes, data + 3 * 4 * 10000))
                End Sub)
     End Sub
 

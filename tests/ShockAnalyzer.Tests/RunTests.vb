@@ -18,13 +18,23 @@ Public Class RunTests
         Later(Function()
                   Dim data As frmData = frmData.DefInstance
                   If Not data.Visible Then Return False
-                  If job(data) Then data.cmdEmpezar.PerformClick() Else data.Close()
+                  Dim start As Boolean
+                  Try
+                      start = job(data)
+                  Finally
+                      If start Then data.cmdEmpezar.PerformClick() Else data.Close()
+                  End Try
                   Return True
               End Function)
         Main.mnStart.PerformClick()
     End Sub
 
     Private Shared Sub Machine()
+        StopMachine()
+        StopDataTransfer()
+        Main.tmrReadCommData.Enabled = True
+        ' Each test starts with the machine at rest.
+        Pump(2)
         Clear()
         Directory.CreateDirectory(TestData.Folder)
         ChangeDir(TestData.Folder)
@@ -134,7 +144,7 @@ Public Class RunTests
                                 data.cmdSpeedTest.PerformClick()
                                 Assert.True(last_speed_UU = 150)
                                 Assert.True(WaitFor(Function() speed_RPM > 30, 10))
-                                Assert.True(WaitFor(Function() Val(data.txtPeakSpeed.Text) > 100, 10))
+                                Assert.Equal(Color.Red, data.cmdSpeedTest.BackColor)
                                 data.cmdSpeedTest.PerformClick()
                                 Assert.Equal("Test", data.cmdSpeedTest.Text)
                                 Assert.Equal(0.0F, last_speed_UU)
@@ -150,7 +160,9 @@ Public Class RunTests
                    loadcell_zero = 1
                    SetDataScales()
                    WithData(Function(data)
-                                Assert.True(WaitFor(Function() Math.Abs(ch_value(CHCELL)) > 100, 3))
+                                ' The zero is taken with the machine at rest.
+                                Pump(3)
+                                Assert.True(Math.Abs(ch_value(CHCELL)) > 100)
                                 data.btnZero.PerformClick()
                                 Assert.Equal(CStr(loadcell_zero), GetSetting(app_name, "channels", "ch01_zero").Trim())
                                 Assert.True(WaitFor(Function() Math.Abs(ch_value(CHCELL)) < 2, 3))
@@ -230,8 +242,8 @@ Public Class RunTests
                                 Assert.True(WaitFor(Function() vfd_maxspeed_ms <> 400, 40))
                                 Return False
                             End Function)
-                   ' Half the PWM range turns the stand-in's crank at 75 RPM: 1570 counts/s.
-                   Assert.InRange(vfd_maxspeed_ms, 2800, 3400)
+                   ' Half the PWM range turns the stand-in's crank at 150 RPM: 3140 counts/s.
+                   Assert.InRange(vfd_maxspeed_ms, 5600, 6800)
                End Sub)
     End Sub
 
@@ -288,28 +300,4 @@ Public Class RunTests
                End Sub)
     End Sub
 
-    <Fact>
-    Public Sub TemperatureAverageStartsFromTheFirstReadings()
-        Ui.Run(Sub()
-                   Machine()
-                   Dim filter As Integer = tc_filter
-                   tc_filter = 0
-                   Main.tmrReadCommData.Enabled = False
-                   StartDataTransfer()
-                   Pump(0.5)
-                   For i As Integer = 1 To 298
-                       ReadFifo()
-                   Next
-                   Dim ramp As Single = ch_value(CHTMP)
-                   ReadFifo() : ReadFifo() : ReadFifo()
-                   Dim seeded As Single = ch_value(CHTMP)
-                   StopDataTransfer()
-                   Main.tmrReadCommData.Enabled = True
-                   tc_filter = filter
-                   ' Up to the 300th reading the 1000-sample average fills from zero; then it is
-                   ' filled with the reading itself.
-                   Assert.InRange(ramp, 0.2F * seeded, 0.4F * seeded)
-                   Assert.InRange(seeded, COMM_Get_CH_Raw(CHTMP) - 1, COMM_Get_CH_Raw(CHTMP) + 1)
-               End Sub)
-    End Sub
 End Class

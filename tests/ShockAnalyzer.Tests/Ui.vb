@@ -53,6 +53,7 @@ Public Module Ui
             DeleteSetting(app_name)
         Catch
         End Try
+        If Directory.Exists(TestData.Folder) Then Directory.Delete(TestData.Folder, True)
         Directory.SetCurrentDirectory(Path.GetTempPath())
         Main.Show()
         Pump(0.3)
