@@ -57,6 +57,8 @@ Public Class frmAuto
             s = lst.Items(i).Text
             ' Skips the three-letter prefix, so "COM12" gives 12.
             p = Val(Mid(s, 4)) 'COM number
+            ' Mono names the ports /dev/ttyS0, /dev/ttyS1, ...: COM1, COM2, ...
+            If s.StartsWith("/dev/tty") Then p = Val(System.Text.RegularExpressions.Regex.Match(s, "\d+$").Value) + 1
             lst.Items(i).SubItems.Add("(opening)")
             ' Cleared so that a nonzero value at the next tick means the device answered.
             version = 0.0

@@ -38,6 +38,7 @@ Partial Class frmMain
     Friend WithEvents mnConfig As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnLoadCell As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnAutoPort As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnUsers As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnUnregister As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents pnlOptions As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents optX_FP As System.Windows.Forms.RadioButton
@@ -102,6 +103,7 @@ Partial Class frmMain
         Me.mnConfig = New System.Windows.Forms.ToolStripMenuItem
         Me.mnLoadCell = New System.Windows.Forms.ToolStripMenuItem
         Me.mnAutoPort = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnUsers = New System.Windows.Forms.ToolStripMenuItem
         Me.mnUnregister = New System.Windows.Forms.ToolStripMenuItem
         Me.pnlOptions = New System.Windows.Forms.FlowLayoutPanel
         Me.optX_FP = New System.Windows.Forms.RadioButton
@@ -256,7 +258,7 @@ Partial Class frmMain
         '
         'mnTools
         '
-        Me.mnTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnConfig, Me.mnLoadCell, Me.mnAutoPort, Me.mnUnregister})
+        Me.mnTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnConfig, Me.mnLoadCell, Me.mnUsers, Me.mnAutoPort, Me.mnUnregister})
         Me.mnTools.Name = "mnTools"
         Me.mnTools.Text = "T&ools"
         '
@@ -269,6 +271,11 @@ Partial Class frmMain
         '
         Me.mnLoadCell.Name = "mnLoadCell"
         Me.mnLoadCell.Text = "&Load cell..."
+        '
+        'mnUsers
+        '
+        Me.mnUsers.Name = "mnUsers"
+        Me.mnUsers.Text = "&Users..."
         '
         'mnAutoPort
         '

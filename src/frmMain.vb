@@ -16,6 +16,7 @@ Public Class frmMain
         InitUserLabels(New String() {msg(176), msg(177), msg(178)})
         AddColumns()
         LoadWindow(Me)
+        RegisterExtension()
         ' With no folder stored, tests go to the folder the program starts in.
         If ruta = "" Then ruta = CurDir()
         ChangeDir(ruta)
@@ -202,6 +203,48 @@ Public Class frmMain
 
     Private Sub mnMoveToPos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnMoveToPos.Click
         MoveToPos()
+    End Sub
+
+    ''' <summary>
+    ''' What the configuration changed reaches the grid, the device link and the graph.
+    ''' </summary>
+    Private Sub mnConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnConfig.Click
+        frmConfiguracion_ = New frmConfiguracion
+        frmConfiguracion_.ShowDialog()
+        frmConfiguracion_ = Nothing
+        SetUnitConstants()
+        ChangeLanguage(Me)
+        InitUserLabels(New String() {msg(176), msg(177), msg(178)})
+        AddColumns()
+        For current_test = 0 To total_tests - 1
+            GetTest()
+            at.UpdateGrid()
+            If current_test = 0 Then at.ChangeColours()
+        Next
+        SetDataScales()
+        SaveConfig()
+        ReDrawAll()
+    End Sub
+
+    Private Sub mnLoadCell_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnLoadCell.Click
+        Dim f As New frmLoadCell
+        f.ShowDialog()
+        SetDataScales()
+    End Sub
+
+    Private Sub mnUsers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnUsers.Click, cmdUsers.Click
+        Dim f As New frmLogin
+        f.ShowDialog()
+        cmdUsers.Visible = passEnabled
+    End Sub
+
+    Private Sub mnAutoPort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAutoPort.Click
+        fauto = New frmAuto
+        fauto.ShowDialog()
+    End Sub
+
+    Private Sub mnUnregister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnUnregister.Click
+        DesRegistraExtension()
     End Sub
 
     Private Sub mnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnExit.Click

@@ -41,6 +41,8 @@ Public Class RunTests
         min_PWM = 80
         vfd_maxspeed_ms = 400
         tc_cold_level = 0 : tc_warning_level = 0 : tc_hazard_level = 0
+        ' The pot in counts and the load cell in kg, as a new configuration has them.
+        ch_scale(0) = 1 : ch_scale(1) = 0.01F
         loadcell_zero = COMM_Get_CH_Raw(1)
         SetDataScales()
         ultimo_ensayo = 0

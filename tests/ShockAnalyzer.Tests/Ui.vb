@@ -6,6 +6,8 @@ Public Module Ui
     Private ReadOnly work As New System.Collections.Concurrent.BlockingCollection(Of Action)
     Private thread As Threading.Thread
     Private started As Boolean
+    ' Where the registry stand-in keeps what the program registers.
+    Public ReadOnly Registry As String = Path.Combine(Path.GetTempPath(), "ShockAnalyzerTests.registry")
     ' Exceptions that reached the program's message loop, which would show the error dialog.
     Private ReadOnly failures As New List(Of Exception)
 
@@ -54,6 +56,8 @@ Public Module Ui
         Catch
         End Try
         If Directory.Exists(TestData.Folder) Then Directory.Delete(TestData.Folder, True)
+        Environment.SetEnvironmentVariable("ADVAPI32_REGISTRY", Registry)
+        File.Delete(Registry)
         Directory.SetCurrentDirectory(Path.GetTempPath())
         Main.Show()
         Pump(0.3)
@@ -89,8 +93,16 @@ Public Module Ui
     Public Sub Later(ByVal job As Func(Of Boolean))
         Dim t As New Timer With {.Interval = 50}
         Dim until As Date = Now.AddSeconds(30)
+        Dim busy As Boolean
+        ' A job that pumps messages itself is not started again by its own timer meanwhile.
         AddHandler t.Tick, Sub()
-                               If Now > until OrElse job() Then t.Stop()
+                               If busy Then Exit Sub
+                               busy = True
+                               Try
+                                   If Now > until OrElse job() Then t.Stop()
+                               Finally
+                                   busy = False
+                               End Try
                            End Sub
         t.Start()
     End Sub
