@@ -107,8 +107,12 @@ Public Class FileTests
                    Clear()
                    Imported("SPEED_A")
                    Dim fichero As String = Path.Combine(TestData.Folder, "SPEED_A.txt")
+                   ' The table comes from the averaged speed loop whichever mode is shown.
+                   Main.optX_FPT.Checked = True
                    Later(Function() Press("OK"))
                    at.ExportSpeed(fichero)
+                   Assert.Equal(CInt(mode.FPT), modo)
+                   Main.optX_FP.Checked = True
                    Dim lines = File.ReadAllLines(fichero)
                    Assert.Equal({"SPEED" & vbTab & "FORCE", "mm/s" & vbTab & "Kg (Rebound)"}, lines.Take(2))
                    Assert.InRange(Val(lines(3).Split(vbTab)(1)), 35, 50)
