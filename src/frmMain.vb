@@ -11,10 +11,7 @@ Public Class frmMain
         appdir = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location)
         LoadConfig()
         LoadLanguage()
-        ChangeLanguage(Me)
-        SetUnitConstants()
-        InitUserLabels(New String() {msg(176), msg(177), msg(178)})
-        AddColumns()
+        ApplyLanguageAndUnits()
         LoadWindow(Me)
         RegisterExtension()
         ' With no folder stored, tests go to the folder the program starts in.
@@ -37,6 +34,17 @@ Public Class frmMain
         SaveWindow(Me)
         StopMachine()
         COMM_Close_Connection()
+    End Sub
+
+    ''' <summary>
+    ''' The captions, user levels and grid headers in the current language and units, at start
+    ''' and after the configuration.
+    ''' </summary>
+    Private Sub ApplyLanguageAndUnits()
+        ChangeLanguage(Me)
+        SetUnitConstants()
+        InitUserLabels(New String() {msg(176), msg(177), msg(178)})
+        AddColumns()
     End Sub
 
     ''' <summary>
@@ -212,15 +220,13 @@ Public Class frmMain
         frmConfiguracion_ = New frmConfiguracion
         frmConfiguracion_.ShowDialog()
         frmConfiguracion_ = Nothing
-        SetUnitConstants()
-        ChangeLanguage(Me)
-        InitUserLabels(New String() {msg(176), msg(177), msg(178)})
-        AddColumns()
+        ApplyLanguageAndUnits()
         For current_test = 0 To total_tests - 1
             GetTest()
             at.UpdateGrid()
-            If current_test = 0 Then at.ChangeColours()
         Next
+        ' ChangeColours recolours every row.
+        If total_tests > 0 Then at.ChangeColours()
         SetDataScales()
         SaveConfig()
         ReDrawAll()
