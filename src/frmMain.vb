@@ -110,10 +110,14 @@ Public Class frmMain
     End Sub
 
     Private Sub tmrReadCommData_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrReadCommData.Tick
-        While COMM_Get_FIFO_Size() > 0
-            ReadFifo()
-        End While
-        CheckConnection()
+        ' Without the device library, as OpenPort allows, the link stays red.
+        Try
+            While COMM_Get_FIFO_Size() > 0
+                ReadFifo()
+            End While
+            CheckConnection()
+        Catch ex As DllNotFoundException
+        End Try
     End Sub
 
     ''' <summary>

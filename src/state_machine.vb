@@ -126,6 +126,9 @@ Module state_machine
                     Exit Sub
                 Else
                     .ShowDialog()
+                    ' Start and cancel both end the dialog by Hide, which under Mono leaves the main
+                    ' window disabled.
+                    frmMain.Enabled = True
                     If .abortar Then Exit Sub  'Cancel
                 End If
             End With

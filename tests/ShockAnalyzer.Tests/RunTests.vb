@@ -72,6 +72,10 @@ Public Class RunTests
                    Assert.Equal({2, 2}, {at.st_turns(0), at.st_turns(1)})
                    Assert.True(File.Exists(Path.Combine(TestData.Folder, "RUN_001.shkx")))
                    Assert.Equal("RUN_002", test_Name)
+                   ' The main window answers its menus once the test has ended.
+                   Assert.True(Main.Enabled)
+                   Main.mnRemoveAll.PerformClick()
+                   Assert.Equal(0, total_tests)
                End Sub)
     End Sub
 
