@@ -445,7 +445,8 @@ Friend Class frmData
             SaveProfiles()
         End If
     End Sub
-    Private Sub grd_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grd.CellValidated
+    ' Mono stores a typed value after CellValidated, so the edit is taken again at CellEndEdit.
+    Private Sub grd_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grd.CellValidated, grd.CellEndEdit
         If cargando Then Exit Sub
         UpdateTestSequence()
         If cmbProfiles.Items.Count > 0 And selected >= 0 Then
@@ -684,6 +685,8 @@ Friend Class frmData
     End Sub
 
     Private Sub grd_UserDeletedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles grd.UserDeletedRow
+        ' Mono's Rows.Clear in LoadTestSeqToGrid raises it too.
+        If cargando Then Exit Sub
         UpdateTestSequence()
     End Sub
 

@@ -142,6 +142,30 @@ Public Class RunTests
     End Sub
 
     <Fact>
+    Public Sub ChoosingAProfileBringsBackItsSequence()
+        Ui.Run(Sub()
+                   Machine()
+                   Profile("100,1,3;")
+                   WithData(Function(data)
+                                data.cmdAddProfile.PerformClick()
+                                ' Typed into the new profile's empty grid, Return after the last cell.
+                                Dim typed() As String = {"250", "2", "4"}
+                                For c As Integer = 0 To 2
+                                    data.grd.CurrentCell = data.grd.Rows(0).Cells(c)
+                                    data.grd.BeginEdit(True)
+                                    data.grd.EditingControl.Text = typed(c)
+                                Next
+                                data.grd.CurrentCell = data.grd.Rows(1).Cells(2)
+                                data.cmbProfiles.SelectedIndex = 0
+                                Assert.Equal("100", CStr(data.grd.Rows(0).Cells(0).Value).Trim())
+                                Assert.Equal("100,1,3;", test_seq_str)
+                                Assert.Equal("PROFILE 2| 250, 2, 4;", GetSetting(app_name, "profiles", "profile_1"))
+                                Return False
+                            End Function)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SpeedTestRunsTheMachineUntilStopped()
         Ui.Run(Sub()
                    Machine()
