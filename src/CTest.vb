@@ -1057,7 +1057,7 @@ no_tant_fum_fum:
             Print(1, GetHeaderBlock() & vbCrLf)
             Print(1, vbCrLf)
         End If
-        Print(1, "Time" & separado & "Subtest" & separado & "Position" & separado & "Speed (" & str_speed & ")" & separado & "Force (" & str_speed & ")" & separado &
+        Print(1, "Time" & separado & "Subtest" & separado & "Position" & separado & "Speed (" & str_speed & ")" & separado & "Force (" & str_force & ")" & separado &
         "Temp (" & str_temp & ")" & separado & separado)
 
         If export_raw Then Print(1, "SAMPLE" & separado & "POSITION (raw)" & separado & "FORCE (raw)" & separado & separado)

@@ -203,9 +203,10 @@ Public Class frmMain
     Private Sub mnComments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnComments.Click
         If Not SelectRow() Then Exit Sub
         Dim f As New frmComments
-        f.txtComments.Text = CStr(grd.Rows(current_test).Cells("comments").Value)
+        ' The box uses vbLf for its line breaks; the header and LoadTest use vbCrLf.
+        f.txtComments.Text = Replace(CStr(grd.Rows(current_test).Cells("comments").Value), vbCrLf, vbLf)
         If f.ShowDialog() <> DialogResult.OK Then Exit Sub
-        grd.Rows(current_test).Cells("comments").Value = f.txtComments.Text
+        grd.Rows(current_test).Cells("comments").Value = Replace(f.txtComments.Text, vbLf, vbCrLf)
         grd.Rows(current_test).Cells("changed").Value = "*"
     End Sub
 

@@ -87,7 +87,7 @@ Public Class FileTests
                    Later(Function() Press("OK"))
                    at.ExportExcel(fichero)
                    Dim lines = File.ReadAllLines(fichero)
-                   Assert.StartsWith("Time; Subtest; Position; Speed", lines(0))
+                   Assert.StartsWith("Time; Subtest; Position; Speed (mm/s); Force (Kg)", lines(0))
                    Assert.Contains("SAMPLE; POSITION (raw); FORCE (raw)", lines(0))
                    Assert.EndsWith("Current Subtest=2", lines(0))
                    Assert.Equal(at.st_positions(1) - at.st_positions(0), lines.Length - 1)
@@ -157,14 +157,20 @@ Public Class FileTests
                    Later(Function()
                              Dim f = Application.OpenForms.OfType(Of frmComments).FirstOrDefault()
                              If f Is Nothing Then Return False
-                             f.txtComments.Text = "see http://example.test/a"
+                             ' Two lines, as typed with Return.
+                             f.txtComments.Text = "Valve test" & vbLf & "see http://example.test/a"
                              Return Press("OK")
                          End Function)
                    Main.mnComments.PerformClick()
-                   Assert.Equal("see http://example.test/a", Cell(0, "comments"))
                    Assert.Equal("*", Cell(0, "changed"))
                    at.SaveTestFile()
-                   Assert.Contains("comments=see http://example.test/a", File.ReadAllText(Path.Combine(TestData.Folder, "COMMENT_A.shkx")))
+                   Clear()
+                   Main.OpenTestFile(Path.Combine(TestData.Folder, "COMMENT_A.shkx"))
+                   Assert.Equal("Valve test" & vbCrLf & "see http://example.test/a", Cell(0, "comments"))
+                   ' Shown again and confirmed unchanged, the comment stays as it is.
+                   Later(Function() Press("OK"))
+                   Main.mnComments.PerformClick()
+                   Assert.Equal("Valve test" & vbCrLf & "see http://example.test/a", Cell(0, "comments"))
                End Sub)
     End Sub
 
