@@ -329,9 +329,10 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' A row's view box and its subtest ("n: laps", or "All" for -1) redraw at once.
+    ''' A row's view box and its subtest ("n: laps", or "All" for -1) redraw at once. Mono raises
+    ''' no CurrentCellDirtyStateChanged; a click on a box commits through CellContentClick.
     ''' </summary>
-    Private Sub grd_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grd.CurrentCellDirtyStateChanged
+    Private Sub grd_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grd.CurrentCellDirtyStateChanged, grd.CellContentClick
         If grd.CurrentCell.OwningColumn.Name = "view" Or grd.CurrentCell.OwningColumn.Name = "view_speed" Then grd.CommitEdit(DataGridViewDataErrorContexts.Commit)
     End Sub
 
@@ -359,13 +360,17 @@ Public Class frmMain
         ReDrawAll()
     End Sub
 
-    Private Sub graph_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseWheel
-        If e.Delta > 0 Then zoom_mas() Else zoom_menos()
-    End Sub
-
     Private Sub graph_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseDown
         moviendo = True
         mouse_x = e.X : mouse_y = e.Y
+    End Sub
+
+    ''' <summary>
+    ''' In the time modes the cursor line lies under the pointer: a press on it drags the graph.
+    ''' </summary>
+    Private Sub picLineV_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picLineV.MouseDown
+        graph.Capture = True
+        graph_MouseDown(graph, New MouseEventArgs(e.Button, e.Clicks, picLineV.Left - graph.Left + e.X, picLineV.Top - graph.Top + e.Y, 0))
     End Sub
 
     Private Sub graph_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph.MouseUp

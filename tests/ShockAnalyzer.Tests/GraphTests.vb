@@ -86,9 +86,13 @@ Public Class GraphTests
         Ui.Run(Sub()
                    OneTest()
                    Assert.True(TracePixels() > 300)
+                   ' Each click on the row's view box, as the grid raises it, redraws with its new value.
                    Main.grd.CurrentCell = Main.grd.Rows(0).Cells("view")
-                   Main.grd.Rows(0).Cells("view").Value = False
+                   Dim click = GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                   click.Invoke(Main.grd, {New DataGridViewCellEventArgs(Main.grd.Columns("view").Index, 0)})
                    Assert.True(TracePixels() < 100)
+                   click.Invoke(Main.grd, {New DataGridViewCellEventArgs(Main.grd.Columns("view").Index, 0)})
+                   Assert.True(TracePixels() > 300)
                End Sub)
     End Sub
 
@@ -120,9 +124,6 @@ Public Class GraphTests
                    Main.mnZoomIn.PerformClick()
                    Main.mnZoomReset.PerformClick()
                    Assert.Equal(1.0F, zoom)
-                   Dim wheel = GetType(Control).GetMethod("OnMouseWheel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                   wheel.Invoke(Main.graph, {New MouseEventArgs(MouseButtons.None, 0, 100, 100, 120)})
-                   Assert.Equal(1.4F, zoom)
                    Dim scale As Single = scale_cell
                    Dim mouse = Sub(name As String, x As Integer, y As Integer) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.graph, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
                    mouse("OnMouseDown", 100, 100)
@@ -146,6 +147,13 @@ Public Class GraphTests
                    Assert.True(Main.txtLabel.Visible)
                    Assert.True(Main.picLineV.Visible)
                    Assert.Contains("Ptr: " & CInt((x2s - 30) / scaleX / 0.001), Main.txtLabel.Text.Replace(vbCrLf, " "))
+                   ' A press on the cursor line under the pointer starts a drag of the graph.
+                   Dim mouse = Sub(c As Control, name As String, x As Integer) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, x, 100, 0)})
+                   Dim offset As Single = offsetx
+                   mouse(Main.picLineV, "OnMouseDown", 1)
+                   mouse(Main.graph, "OnMouseMove", x2s + 51)
+                   mouse(Main.graph, "OnMouseUp", x2s + 51)
+                   Assert.Equal(offset + 50 / scaleX, offsetx, 3)
                    Main.optX_FP.Checked = True
                    GetTest()
                    move(x2s)
