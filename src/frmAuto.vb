@@ -43,6 +43,15 @@ Public Class frmAuto
         siguiente_puerto()
     End Sub
 
+    ''' <summary>
+    ''' The COM number of a port name: the three-letter prefix is skipped, so "COM12" gives 12, and
+    ''' Mono's /dev/ttyS0, /dev/ttyS1, ... are COM1, COM2, ...
+    ''' </summary>
+    Public Shared Function PortNumber(ByVal s As String) As Integer
+        If s Like "/dev/tty*" Then Return Val(System.Text.RegularExpressions.Regex.Match(s, "\d+$").Value) + 1
+        Return Val(Mid(s, 4))
+    End Function
+
     Private Sub siguiente_puerto()
 
         ' Again stays disabled while a scan runs, so inicio cannot restart it midway.
@@ -55,10 +64,7 @@ Public Class frmAuto
             btnAgain.Enabled = True
         Else
             s = lst.Items(i).Text
-            ' Skips the three-letter prefix, so "COM12" gives 12.
-            p = Val(Mid(s, 4)) 'COM number
-            ' Mono names the ports /dev/ttyS0, /dev/ttyS1, ...: COM1, COM2, ...
-            If s.StartsWith("/dev/tty") Then p = Val(System.Text.RegularExpressions.Regex.Match(s, "\d+$").Value) + 1
+            p = PortNumber(s) 'COM number
             lst.Items(i).SubItems.Add("(opening)")
             ' Cleared so that a nonzero value at the next tick means the device answered.
             version = 0.0

@@ -46,9 +46,8 @@ Friend Class frmConfiguracion
 		For n = 0 To UBound(puertos)
 			cmbCOM.Items.Add(puertos(n))
 			
-			' Mid from the 4th character drops the three-letter prefix. For example, "COM7" gives
-			' 7 and "TCP0" gives 0.
-			puerto = Val(Mid(puertos(n), 4))
+			' As frmAuto reads them: "COM7" gives 7, "TCP0" gives 0 and "/dev/ttyS0" gives 1.
+			puerto = frmAuto.PortNumber(puertos(n))
 			If puerto = modulo.puerto Then
 				' TCP0 is always added first because enable_simul is set just above, so port n
 				' from GetPortNames sits at index n + 1.
@@ -299,7 +298,7 @@ Friend Class frmConfiguracion
 		
 		' This sets puerto outside this method, because the local of the same name in Load is not
 		' in scope. The handler runs only after focus leaves the list.
-		puerto = Val(Mid(cmbCOM.SelectedItem, 4))
+		puerto = frmAuto.PortNumber(cmbCOM.SelectedItem)
 		
 		state_machine.OpenPort(puerto, False)
 	End Sub

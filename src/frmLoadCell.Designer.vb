@@ -250,7 +250,6 @@
         '
         'btnOK
         '
-        Me.btnOK.Anchor = System.Windows.Forms.AnchorStyles.Bottom
         Me.btnOK.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
         Me.btnOK.Cursor = System.Windows.Forms.Cursors.Default
         Me.btnOK.ForeColor = System.Drawing.Color.Black

@@ -164,6 +164,12 @@ Public Class SetupTests
                    Assert.Equal("COMMUNICATION DONE IN COM1", found)
                    Assert.Equal(1S, puerto)
                    Assert.Equal(1S, conectado)
+                   ' The configuration shows the found port (Mono's first name) and keeps it when left.
+                   WithConfiguration(Sub(f)
+                                         Assert.Equal(IO.Ports.SerialPort.GetPortNames()(0), CStr(f.cmbCOM.SelectedItem))
+                                         f.ValidateChildren()
+                                     End Sub)
+                   Assert.Equal(1S, puerto)
                End Sub)
     End Sub
 
