@@ -181,8 +181,7 @@ Public Class FileTests
                    File.Delete(log)
                    Environment.SetEnvironmentVariable("PATH", appdir & ":" & Environment.GetEnvironmentVariable("PATH"))
                    Dim f As New frmComments
-                   Dim raise = GetType(RichTextBox).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                   raise.Invoke(f.txtComments, {New LinkClickedEventArgs("http://example.test/a")})
+                   Raise(f.txtComments, "OnLinkClicked", New LinkClickedEventArgs("http://example.test/a"))
                    Assert.True(WaitFor(Function() File.Exists(log), 5))
                    Assert.Equal("http://example.test/a", File.ReadAllText(log).Trim())
                End Sub)

@@ -88,10 +88,10 @@ Public Class GraphTests
                    Assert.True(TracePixels() > 300)
                    ' Each click on the row's view box, as the grid raises it, redraws with its new value.
                    Main.grd.CurrentCell = Main.grd.Rows(0).Cells("view")
-                   Dim click = GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                   click.Invoke(Main.grd, {New DataGridViewCellEventArgs(Main.grd.Columns("view").Index, 0)})
+                   Dim click = Sub() Raise(Main.grd, "OnCellContentClick", New DataGridViewCellEventArgs(Main.grd.Columns("view").Index, 0))
+                   click()
                    Assert.True(TracePixels() < 100)
-                   click.Invoke(Main.grd, {New DataGridViewCellEventArgs(Main.grd.Columns("view").Index, 0)})
+                   click()
                    Assert.True(TracePixels() > 300)
                End Sub)
     End Sub
@@ -125,7 +125,7 @@ Public Class GraphTests
                    Main.mnZoomReset.PerformClick()
                    Assert.Equal(1.0F, zoom)
                    Dim scale As Single = scale_cell
-                   Dim mouse = Sub(name As String, x As Integer, y As Integer) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.graph, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+                   Dim mouse = Sub(name As String, x As Integer, y As Integer) Raise(Main.graph, name, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
                    mouse("OnMouseDown", 100, 100)
                    mouse("OnMouseMove", 100, 150)
                    mouse("OnMouseUp", 100, 150)
@@ -140,7 +140,7 @@ Public Class GraphTests
                    OneTest()
                    Main.optX_FPT.Checked = True
                    GetTest()
-                   Dim move = Sub(x As Integer) GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.graph, {New MouseEventArgs(MouseButtons.None, 0, x, 100, 0)})
+                   Dim move = Sub(x As Integer) Raise(Main.graph, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, 100, 0))
                    ' Samples are 1 ms apart from the left margin of 30 pixels.
                    Dim x2s As Integer = CInt(30 + 2 * scaleX)
                    move(x2s)
@@ -148,7 +148,7 @@ Public Class GraphTests
                    Assert.True(Main.picLineV.Visible)
                    Assert.Contains("Ptr: " & CInt((x2s - 30) / scaleX / 0.001), Main.txtLabel.Text.Replace(vbCrLf, " "))
                    ' A press on the cursor line under the pointer starts a drag of the graph.
-                   Dim mouse = Sub(c As Control, name As String, x As Integer) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, x, 100, 0)})
+                   Dim mouse = Sub(c As Control, name As String, x As Integer) Raise(c, name, New MouseEventArgs(MouseButtons.Left, 1, x, 100, 0))
                    Dim offset As Single = offsetx
                    mouse(Main.picLineV, "OnMouseDown", 1)
                    mouse(Main.graph, "OnMouseMove", x2s + 51)

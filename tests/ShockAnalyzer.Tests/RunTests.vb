@@ -86,8 +86,7 @@ Public Class RunTests
                    Profile("60,1,20;")
                    Later(Function()
                              If Not frmRunning_visible OrElse status_record <> ST_REC.ST_RECORD OrElse at.counter < 500 Then Return False
-                             Dim key = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                             key.Invoke(frmRunning_, {New KeyEventArgs(Keys.Escape)})
+                             Raise(frmRunning_, "OnKeyDown", New KeyEventArgs(Keys.Escape))
                              Return True
                          End Function)
                    WithData(Function(data)
@@ -119,8 +118,7 @@ Public Class RunTests
                                 Assert.Equal(1, data.grd.RowCount)
                                 data.grd.Rows.Add(90, 1, 4)
                                 ' As the grid does when the user leaves the edited cell.
-                                Dim validated = GetType(DataGridView).GetMethod("OnCellValidated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                validated.Invoke(data.grd, {New DataGridViewCellEventArgs(2, 0)})
+                                Raise(data.grd, "OnCellValidated", New DataGridViewCellEventArgs(2, 0))
                                 Assert.Equal("PROFILE 3| 90, 1, 4;", GetSetting(app_name, "profiles", "profile_2"))
                                 Later(Function() Press("Yes"))
                                 data.cmdRemoveProfile.PerformClick()
