@@ -252,7 +252,7 @@ Public Class CTest
         s &= "subtests=" & CStr(number_of_subtests) & vbCrLf
         s = s & "multi=" & r.Cells("multi").Value & vbCrLf
         s = s & "target_speeds=" & r.Cells("target_speeds").Value & vbCrLf
-        s = s & "max_time=" & r.Cells("Tmax").Value & vbCrLf
+        s = s & "max_time=" & r.Cells("Time").Value & vbCrLf
 
 
         s &= vbCrLf & "//Note: all units below are System Units (mm, kg, and ºC)" & vbCrLf
@@ -691,6 +691,7 @@ Public Class CTest
         'process data
         channel_num = 0
         While myFile.Peek() >= 0
+            s_p = 0
             linea = myFile.ReadLine()
             leido = linea : leido = leido.Replace(" ", "")
             For pos = 0 To 14
@@ -863,7 +864,7 @@ no_tant_fum_fum:
 
     Public Sub SaveTestFile_MULTI()
         Dim channel_num As Short
-        Dim i As Short
+        Dim i As Long
         Dim row As DataGridViewRow
         Dim j As Short
         Dim test_count As Short
@@ -873,9 +874,9 @@ no_tant_fum_fum:
         carpeta = CurDir()
         If Right(carpeta, 1) <> "\" Then carpeta = carpeta & "\"
         row = frmMain.grd.Rows(current_test)
-        If Dir(carpeta & nombre_antiguo & ".shkx") <> "" Then
+        If Dir(carpeta & nombre_antiguo & "_MULTI.shkx") <> "" Then
             ' file .SHK exists
-            Dim atrib As Short = GetAttr(carpeta & nombre_antiguo & ".shkx")
+            Dim atrib As Short = GetAttr(carpeta & nombre_antiguo & "_MULTI.shkx")
             If (atrib And FileAttribute.ReadOnly) Then
                 'file is read only
                 If MsgBox(msg(65), MsgBoxStyle.Information Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
@@ -883,11 +884,11 @@ no_tant_fum_fum:
                 On Error GoTo no_tant_fum_fum
 
 
-                SetAttr(carpeta & nombre_antiguo & ".shkx", atrib And Not FileAttribute.ReadOnly)
+                SetAttr(carpeta & nombre_antiguo & "_MULTI.shkx", atrib And Not FileAttribute.ReadOnly)
                 On Error GoTo 0
             End If
 
-            Kill(carpeta & nombre_antiguo & ".shkx")
+            Kill(carpeta & nombre_antiguo & "_MULTI.shkx")
         End If
         ' Writes the header of the current test once, then the first three channels of every
         ' grid row.
@@ -987,10 +988,10 @@ no_tant_fum_fum:
                     speedprev = speeds(f)
                     forceprev = fuerzas(f)
                     f += 1
-                    ' f wraps past test_sensor_length, and curr_subtest is reused to count
-                    ' wraps. Output stops after two wraps, and curr_subtest keeps its new
-                    ' value afterwards.
-                    If f > test_sensor_length Then
+                    ' f wraps past test_sensor_length or the end of speeds, and curr_subtest is
+                    ' reused to count wraps. Output stops after two wraps, and curr_subtest keeps
+                    ' its new value afterwards.
+                    If f > Math.Min(test_sensor_length, MAX_INTERP) Then
                         f = 1
                         curr_subtest += 1
                     End If
@@ -1068,7 +1069,7 @@ no_tant_fum_fum:
         'export test_
         row = frmMain.grd.Rows(current_test)
         'current subtest always ==0 if not filtering
-        If subtest_filter >= 0 Then current_subtest = subtest_filter + 1
+        If subtest_filter >= 0 Then current_subtest = subtest_filter
         For position = curr_test_start To curr_test_end - 1
 
             'if subtest filtering is activated, set current subtest
@@ -1170,6 +1171,7 @@ no_tant_fum_fum:
         If n <= 0 Then Exit Sub        'no data
         For j = inicio To final - 1
             m = ToUserUnits(channels(j, 1) * IIf(invert_cell, -1, 1), UT.FORCE)
+            pos = ToUserUnits(channels(j, 3), UT.POS)
             mx += pos : my += m
             mx2 += pos * pos : my2 += m * m
             mxy += pos * m

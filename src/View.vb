@@ -44,6 +44,7 @@ Module view
         End If
 
         If im Is Nothing Then
+            If pic.Image IsNot Nothing Then pic.Image.Dispose()
             pic.Image = New Bitmap(pic.Width, pic.Height)
             im = pic.Image
         End If
@@ -129,6 +130,7 @@ Module view
         Dim sf As StringFormat = New StringFormat
         Dim br As SolidBrush = New SolidBrush(ColorTranslator.FromOle(dotLines_Color))
         Dim oy As Integer = view.oy
+        Dim ax As Integer = view.ax
         Dim modo As Integer = modulo.modo
         Dim mleft, delta As Single
         Dim pleft, pright As Integer
@@ -145,8 +147,7 @@ Module view
             oy = oy_temp
             modo = 3
             mleft = ml
-            ' This writes the module-level ax, so a later CalcScales in the same redraw sees the
-            ' temperature chart width.
+            ' The temperature chart width goes to the local ax; CalcScales keeps the main chart's.
             ax = im.Width - mleft - ml
             delta = scaleX_temp * stepX_temp
             pright = im.Width
@@ -157,7 +158,7 @@ Module view
             'no dibuja nada, se escala dinamicamente para adaptarse
         Else
             vel = 0
-            If modo = 1 Then pleft = 0 - ox : pright = ax - ox
+            If modo = 1 Then pright = ax - ox
             For x = pleft To pright Step delta
 
                 Dim gx As Integer = GetX(vel)
@@ -863,7 +864,7 @@ Module view
             t += step_temp
         End While
 
-        gr.DrawString(str_temp, fnt, br, im.Width - 40, oy - 7, sf)
+        gr.DrawString(str_temp, fnt, br, im.Width - 40, oy_temp - 7, sf)
 
     End Sub
 
@@ -931,12 +932,12 @@ Module view
         If ptr > at.test_length Then ptr = at.test_length
 
         If at.channels Is Nothing Then Exit Sub
-        vel = IIf(modo = 3, at.channels(ptr, 3), at.channels(ptr, 5))
+        vel = ToUserUnits(IIf(modo = 3, at.channels(ptr, 3), at.channels(ptr, 5)), IIf(modo = 3, UT.POS, UT.VEL))
         label_h = IIf(modo = 3, "Posf", "Vel")
         ax = IIf(modo = 3, str_pos, str_speed)
 
 
-        force = at.channels(ptr, 4)
+        force = ToUserUnits(at.channels(ptr, 4), UT.FORCE)
         With frmMain
             y3 = .graph.Top + oy - (vel * scale_pos)
             If y3 < (.graph.Top + .graph.Height) Then

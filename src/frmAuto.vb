@@ -1,6 +1,6 @@
 Public Class frmAuto
     ''' <summary>
-    ''' i is the row being tried and p its COM number, or 0 when the open failed; both carry over to
+    ''' i is the row being tried and p its COM number, or -1 when the open failed; both carry over to
     ''' Timer1_Tick.
     ''' </summary>
     Dim i, p As Integer
@@ -74,8 +74,8 @@ Public Class frmAuto
             Else
                 lst.Items(i).SubItems.Item(1).Text = "(failed)"
                 lst.Items(i).ForeColor = Color.Red
-                ' A value of 0 tells Timer1_Tick the open failed, so no reply is awaited.
-                p = 0
+                ' A value of -1 tells Timer1_Tick the open failed, so no reply is awaited.
+                p = -1
             End If
             'wait 1.5 seconds 
             Timer1.Enabled = True
@@ -85,7 +85,7 @@ Public Class frmAuto
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' i moves on first, so the row just tried is i - 1.
         i = i + 1
-        If p = 0 Then
+        If p = -1 Then
             'failed
             siguiente_puerto()
         Else

@@ -304,8 +304,8 @@ Friend Class frmConfiguracion
 	End Sub
 	Private Sub grd_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grd.CellDoubleClick
 		
-		' Column 0 holds the test number, not a colour.
-		If e.ColumnIndex = 0 Then Exit Sub
+		' Column 0 holds the test number, not a colour, and row -1 is the header.
+		If e.ColumnIndex = 0 Or e.RowIndex < 0 Then Exit Sub
 		
 		Dim celda As DataGridViewCell = grd.Rows(e.RowIndex).Cells(e.ColumnIndex)
 		Dim dialog1 As New ColorDialog
@@ -331,7 +331,7 @@ Friend Class frmConfiguracion
 		cargando = True
 		Select Case key
 			Case "T"
-				cmbOffset.SelectedItem = dato
+				cmbOffset.SelectedItem = CInt(dato)
 				cmbOffset.Enabled = True
 			Case "X"
 				txtSensorLength.Text = dato

@@ -325,11 +325,11 @@ Friend Class frmData
     Private Sub ActualizaVelocidad()
 
         ' A zero speed turns the speed test off. Every UpdateVariables call therefore stops the
-        ' machine unless a speed test is running.
+        ' machine unless a speed, temperature or max speed test is running.
         If last_speed_UU = 0 Then vel_test = False
         If vel_test Then
             UpdateSpeed(Val(txtSpeed.Text))
-        Else
+        ElseIf Not test_temp And Not max_speed_test_ongoing Then
             StopMachine()
         End If
     End Sub
@@ -356,6 +356,7 @@ Friend Class frmData
             vel_test = True
             last_speed_UU = Val(txtSpeed.Text)
             ActualizaVelocidad()
+            If Not vel_test Then Exit Sub
             cmdSpeedTest.Text = "Stop"
             cmdSpeedTest.BackColor = Color.Red
         Else              'Apagar velocidad
@@ -499,6 +500,7 @@ Friend Class frmData
         Dim cmd As Integer
         Dim feature_desc, feature_str As String
         Dim i As Integer
+        Dim saved As Integer
 
         If cargando Then Exit Sub
 
@@ -514,7 +516,9 @@ Friend Class frmData
             feature_desc = grdFeatures.Rows(k).Cells(1).Value
             cmd = IIf(grdFeatures.Rows(k).Cells(2).Value, 1, 0)
             If feature_name <> "" Then
-                SaveSetting("ShockAnalyzer21", "features", "feature" & k, feature_name & "|" & feature_desc & "|" & cmd)
+                ' Keys stay consecutive, as LoadFeaturesGrid stops at the first missing one.
+                SaveSetting("ShockAnalyzer21", "features", "feature" & saved, feature_name & "|" & feature_desc & "|" & cmd)
+                saved += 1
                 test_comment = test_comment & feature_name & ": " & feature_desc & vbCrLf
                 If cmd Then
                     feature_str = feature_str & feature_desc & "_"

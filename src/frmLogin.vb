@@ -24,7 +24,7 @@ Public Class frmLogin
                 Case 0
                     user = 0
                 Case 1
-                    If txtPassword.Text = GetSetting("ShockAnalyzer21", "admin", "engineer") Then   'Password correct
+                    If PasswordMatches(txtPassword.Text, GetSetting("ShockAnalyzer21", "admin", "engineer")) Then   'Password correct
                         MessageBox.Show(msg(182), msg(181), MessageBoxButtons.OK)
                         user = 1
                     Else
@@ -33,7 +33,7 @@ Public Class frmLogin
 
                     End If
                 Case 2
-                    If txtPassword.Text = GetSetting("ShockAnalyzer21", "admin", "administrator") Then
+                    If PasswordMatches(txtPassword.Text, GetSetting("ShockAnalyzer21", "admin", "administrator")) Then
                         MessageBox.Show(msg(183), msg(181), MessageBoxButtons.OK)
                         user = 2
                     Else
@@ -101,8 +101,8 @@ Public Class frmLogin
             If user_reply = Windows.Forms.DialogResult.Yes Then
                 MessageBox.Show(System.Text.RegularExpressions.Regex.Unescape(msg(187)), msg(186), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 SaveSetting("ShockAnalyzer21", "admin", "password_enabled", "1")
-                SaveSetting("ShockAnalyzer21", "admin", "engineer", "engineer")
-                SaveSetting("ShockAnalyzer21", "admin", "administrator", "administrator")
+                SaveSetting("ShockAnalyzer21", "admin", "engineer", HashPassword("engineer"))
+                SaveSetting("ShockAnalyzer21", "admin", "administrator", HashPassword("administrator"))
                 passEnabled = True
 
                 cmbUserLevel.Enabled = True

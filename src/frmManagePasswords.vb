@@ -31,9 +31,9 @@ Public Class frmManagePasswords
         Select Case user
             Case 1
                 sp = GetSetting("ShockAnalyzer21", "admin", "engineer", "")
-                If txtOldPass.Text = sp Then
+                If PasswordMatches(txtOldPass.Text, sp) Then
                     If Me.txtNewPass.Text = Me.txtNewPass2.Text Then
-                        SaveSetting("ShockAnalyzer21", "admin", "engineer", Me.txtNewPass.Text)
+                        SaveSetting("ShockAnalyzer21", "admin", "engineer", HashPassword(Me.txtNewPass.Text))
                         MessageBox.Show(msg(195), msg(191), MessageBoxButtons.OK)
                     Else
                         MessageBox.Show(msg(197), msg(179), MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -45,9 +45,9 @@ Public Class frmManagePasswords
                 End If
             Case 2
                 sp = GetSetting("ShockAnalyzer21", "admin", "administrator", "")
-                If txtOldPass.Text = sp Then
+                If PasswordMatches(txtOldPass.Text, sp) Then
                     If Me.txtNewPass.Text = Me.txtNewPass2.Text Then
-                        SaveSetting("ShockAnalyzer21", "admin", "administrator", Me.txtNewPass.Text)
+                        SaveSetting("ShockAnalyzer21", "admin", "administrator", HashPassword(Me.txtNewPass.Text))
                         MessageBox.Show(msg(195), msg(191), MessageBoxButtons.OK)
                     Else
                         MessageBox.Show(msg(197), msg(179), MessageBoxButtons.OK, MessageBoxIcon.Error)

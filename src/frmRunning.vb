@@ -113,7 +113,7 @@ Public Class frmRunning
     Public Sub UpdateListPosition(ByVal curr_position As Short)
 
         'Select current seq in the Test List Box
-        If curr_position - 1 < lst.Items.Count Then
+        If curr_position < lst.Items.Count Then
             If curr_position > 0 Then lst.Items(curr_position - 1).Selected = False
             lst.Items(curr_position).Selected = True
         End If
@@ -181,6 +181,7 @@ Public Class frmRunning
 
         f = New Font("Arial", 12, FontStyle.Bold)
         graph.gr.DrawString(mss, f, Brushes.Black, xt - 40, yt - 10)
+        f.Dispose()
 
         pic.Refresh()
 

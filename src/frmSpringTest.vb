@@ -130,6 +130,8 @@ Public Class frmSpringTest
                 ' Lap count 1 marks the start of recording and 2 marks one full lap, which ends
                 ' the test.
                 Select Case loop_spring_test
+                    Case 1 'Start of the lap: samples before it are dropped
+                        at.counter = 0
                     Case 2 'One lap
                         EndSpringTest()
                 End Select

@@ -25,6 +25,7 @@ Module modulo
 
     'const for the usage of the RegisterExtension procedure
     Public Const HKEY_CLASSES_ROOT As Integer = -2147483648
+    Public Const REG_SZ As Integer = 1
 
     ''' <summary>
     ''' RegisterExtension builds its paths from CurDir(). ChangeDir calls ChDir, so if this runs
@@ -33,20 +34,25 @@ Module modulo
     ''' </summary>
     Public Sub RegisterExtension()
 
-        RegSetValue(HKEY_CLASSES_ROOT, ".shkx", 0, "shkx", 0)
-        RegSetValue(HKEY_CLASSES_ROOT, "shkx", 0, "ShockAbsorber Test File (linear)", 0)
+        RegSetValue(HKEY_CLASSES_ROOT, ".shkx", REG_SZ, "shkx", 0)
+        RegSetValue(HKEY_CLASSES_ROOT, "shkx", REG_SZ, "ShockAbsorber Test File (linear)", 0)
 
         'Icon of the new file type
-        RegSetValue(HKEY_CLASSES_ROOT, "shkx\DefaultIcon", 0, CurDir() & "\prilavik.ico", 0)
+        RegSetValue(HKEY_CLASSES_ROOT, "shkx\DefaultIcon", REG_SZ, CurDir() & "\prilavik.ico", 0)
 
 
-        RegSetValue(HKEY_CLASSES_ROOT, "shkx\shell\open\command", 0, CurDir() & "\ShockAnalyzer.exe %1", 0)
+        RegSetValue(HKEY_CLASSES_ROOT, "shkx\shell\open\command", REG_SZ, CurDir() & "\ShockAnalyzer.exe %1", 0)
 
     End Sub
 
 
     Public Sub DesRegistraExtension()
         RegDeleteKey(HKEY_CLASSES_ROOT, ".shkx")
+        ' A key that has subkeys is not deleted, so they go first.
+        RegDeleteKey(HKEY_CLASSES_ROOT, "shkx\shell\open\command")
+        RegDeleteKey(HKEY_CLASSES_ROOT, "shkx\shell\open")
+        RegDeleteKey(HKEY_CLASSES_ROOT, "shkx\shell")
+        RegDeleteKey(HKEY_CLASSES_ROOT, "shkx\DefaultIcon")
         RegDeleteKey(HKEY_CLASSES_ROOT, "shkx")
     End Sub
 
@@ -381,8 +387,8 @@ fin:
 
     Public Sub foco(ByRef ctl As Control)
         If Not TypeOf ctl Is TextBox Then Exit Sub
-        CType(ctl, TextBox).SelectionLength = 0
-        CType(ctl, TextBox).SelectionLength = Len(ctl)
+        CType(ctl, TextBox).SelectionStart = 0
+        CType(ctl, TextBox).SelectionLength = Len(ctl.Text)
     End Sub
 
     Public speed_data(MAX_FILTER) As Single
@@ -396,13 +402,16 @@ fin:
         FileOpen(1, appdir & "\speed_data.ini", OpenMode.Input)
 
         ' Read the data from the data file. 
-        While Not EOF(1)
-            Input(1, s)
-            speed_data(n) = Val(s)
-            n = n + 1
-        End While
-        ' Close the file.  
-        FileClose(1)
+        Try
+            While Not EOF(1)
+                Input(1, s)
+                speed_data(n) = Val(s)
+                n = n + 1
+            End While
+        Finally
+            ' Close the file, also after a failed read.
+            FileClose(1)
+        End Try
     End Sub
 
     Public test_Name As String
@@ -636,6 +645,27 @@ fin:
     Public Sub InitUserLabels(ByVal labels() As String)
         user_s = labels
     End Sub
+
+    ''' <summary>
+    ''' A password as the settings keep it: "pbkdf2$salt$hash", a salted PBKDF2 hash in Base64.
+    ''' </summary>
+    Public Function HashPassword(ByVal password As String) As String
+        Dim salt(15) As Byte
+        Using rng As New Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(salt)
+        End Using
+        Return "pbkdf2$" & Convert.ToBase64String(salt) & "$" & Convert.ToBase64String(New Security.Cryptography.Rfc2898DeriveBytes(password, salt, 10000).GetBytes(32))
+    End Function
+
+    ''' <summary>
+    ''' Whether a typed password is the stored one; a password stored before hashing is compared
+    ''' as it is.
+    ''' </summary>
+    Public Function PasswordMatches(ByVal password As String, ByVal stored As String) As Boolean
+        Dim parts() As String = Split(stored, "$")
+        If parts.Length <> 3 OrElse parts(0) <> "pbkdf2" Then Return password = stored
+        Return Convert.ToBase64String(New Security.Cryptography.Rfc2898DeriveBytes(password, Convert.FromBase64String(parts(1)), 10000).GetBytes(32)) = parts(2)
+    End Function
 
     ''' <summary>
     ''' Position and speed share coef_speed. SLOPE multiplies by both coefficients and ToSystemUnits

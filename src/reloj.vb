@@ -42,6 +42,7 @@ Class reloj
             ' Only Texto0, Texto1 and Value redraw; Caption, Max and Value1 appear at the next
             ' redraw.
             creabitmap()
+            Dibuja()
         End Set
     End Property
     Public Property Texto1() As String
@@ -51,6 +52,7 @@ Class reloj
         Set(ByVal value As String)
             m_texto1 = value
             creabitmap()
+            Dibuja()
         End Set
     End Property
     Public Property Value1() As String
@@ -107,7 +109,10 @@ Class reloj
         Catch ex As Exception
 
         End Try
+        g.Dispose()
+        Dim old As Image = Me.BackgroundImage
         Me.BackgroundImage = b
+        If old IsNot Nothing Then old.Dispose()
     End Sub
     Private Sub creabitmap()
         ' Sized once, at the control's size on first call.
@@ -117,7 +122,8 @@ Class reloj
         Dim g As Graphics = Graphics.FromImage(bmp)
         g.Clear(Color.LightGray)
         Dim res As New Resources.ResourceManager(GetType(reloj))
-        g.DrawImage(CType(res.GetObject("$this.BackgroundImage"), Bitmap), 0, 0)
+        Dim back As Bitmap = CType(res.GetObject("$this.BackgroundImage"), Bitmap)
+        g.DrawImage(back, 0, 0)
         Dim fnt As New Font("Microsoft Sans Serif", 8.25, FontStyle.Bold)
         g.DrawString(m_caption, fnt, Brushes.Black, 22, 8)
         s.Alignment = StringAlignment.Center
@@ -133,13 +139,15 @@ Class reloj
         g.DrawString(m_max / 5 * 5, fnt, Brushes.Black, ox + 80, 160)
         g.DrawString(m_texto0, fnt, Brushes.Black, ox - 40, 46)
         g.DrawString(m_texto1, fnt, Brushes.Black, ox - 40, 118)
+        g.Dispose() : fnt.Dispose() : back.Dispose()
     End Sub
 
     Private Sub reloj_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        m_max = 500
-        m_value = 0
-        m_texto0 = "RPM"
-        m_texto1 = "Force"
+        ' Defaults only for what the host has not set.
+        If m_max = 0 Then m_max = 500
+        If m_value Is Nothing Then m_value = 0
+        If m_texto0 Is Nothing Then m_texto0 = "RPM"
+        If m_texto1 Is Nothing Then m_texto1 = "Force"
     End Sub
 
 End Class

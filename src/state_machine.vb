@@ -442,7 +442,7 @@ Module state_machine
         pot_pos_max = 0.0F
         pot_pos_min = sensor_length
 
-        pot_pos_max = sensor_length / 2
+        pot_pos_mid = sensor_length / 2
     End Sub
 
     Public Sub StopCalibration()
@@ -612,7 +612,7 @@ MsgBoxStyle.Critical, "Port not found")
             GetTest()
 
             ' Declining to discard changes stops removal and leaves the remaining tests in place.
-            If at.CheckChanges(-1) = False Then Exit Sub
+            If at.CheckChanges(-1) = False Then frmMain.cargando = False : Exit Sub
 
             cTests.Remove(1)
             total_tests = total_tests - 1

@@ -12,6 +12,9 @@
 #define MAX_LINES 256
 #define ERROR_SUCCESS 0
 #define ERROR_FILE_NOT_FOUND 2
+#define ERROR_ACCESS_DENIED 5
+#define ERROR_INVALID_PARAMETER 87
+#define REG_SZ 1
 
 static char lines[MAX_LINES][512];
 static int count;
@@ -47,10 +50,11 @@ static void key_name(char *out, size_t size, int hkey, const char *sub) {
     snprintf(out, size, "%08X\\%s", (unsigned)hkey, sub ? sub : "");
 }
 
+/* As the real function, it takes only REG_SZ. */
 int RegSetValueA(int hkey, const char *sub, int type, const char *data, int cb) {
     char key[300];
-    (void)type;
     (void)cb;
+    if (type != REG_SZ) return ERROR_INVALID_PARAMETER;
     key_name(key, sizeof key, hkey, sub);
     load();
     size_t n = strlen(key);
@@ -63,7 +67,7 @@ int RegSetValueA(int hkey, const char *sub, int type, const char *data, int cb) 
     return ERROR_SUCCESS;
 }
 
-/* The key goes with its subkeys. */
+/* As the real function, it refuses a key that has subkeys. */
 int RegDeleteKeyA(int hkey, const char *sub) {
     char key[300];
     key_name(key, sizeof key, hkey, sub);
@@ -71,7 +75,9 @@ int RegDeleteKeyA(int hkey, const char *sub) {
     size_t n = strlen(key);
     int kept = 0;
     for (int i = 0; i < count; i++)
-        if (strncasecmp(lines[i], key, n) != 0 || (lines[i][n] != '=' && lines[i][n] != '\\'))
+        if (strncasecmp(lines[i], key, n) == 0 && lines[i][n] == '\\') return ERROR_ACCESS_DENIED;
+    for (int i = 0; i < count; i++)
+        if (strncasecmp(lines[i], key, n) != 0 || lines[i][n] != '=')
             memmove(lines[kept++], lines[i], sizeof lines[0]);
     if (kept == count) return ERROR_FILE_NOT_FOUND;
     count = kept;

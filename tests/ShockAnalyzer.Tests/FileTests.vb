@@ -15,6 +15,11 @@ Public Class FileTests
                    ' The subtest marks stand in the raw position as -1, -2, ...
                    Dim marks = Enumerable.Range(0, at.test_length).Select(Function(i) at.channels(i, 0)).Where(Function(v) v < 0).Distinct()
                    Assert.Equal({-1.0F, -2.0F, -3.0F}, marks.OrderByDescending(Function(v) v))
+                   ' The offset column, after the force, is taken off each row's own force.
+                   Dim force As Single = at.channels(100, 1)
+                   Clear()
+                   Imported("IMPORT_B", offset:=5)
+                   Assert.Equal(force, at.channels(100, 1))
                End Sub)
     End Sub
 
@@ -65,13 +70,19 @@ Public Class FileTests
         Ui.Run(Sub()
                    Clear()
                    Imported("MULTI_A")
-                   Imported("MULTI_B", 1.5)
+                   ' Longer than a Short counts.
+                   Imported("MULTI_B", 1.5, 34)
                    Main.grd.CurrentCell = Main.grd.Rows(0).Cells("name")
+                   at.SaveTestFile()
+                   ' The name edited but kept: its single-test file stays.
+                   Main.grd.BeginEdit(True)
+                   Main.grd.EndEdit()
                    Dim second As Single = CType(cTests(2), CTest).channels(0, 0)
                    Main.mnSaveMulti.PerformClick()
+                   Assert.True(File.Exists(Path.Combine(TestData.Folder, "MULTI_A.shkx")))
                    Dim bytes = File.ReadAllBytes(Path.Combine(TestData.Folder, "MULTI_A_MULTI.shkx"))
                    ' The header, "#", then three channels of each row's samples.
-                   Dim data As Integer = bytes.Length - 3 * 4 * 20000
+                   Dim data As Integer = bytes.Length - 3 * 4 * (10000 + 34000)
                    Assert.Equal(CByte(Asc("#")), bytes(data - 1))
                    Assert.Equal(second, BitConverter.ToSingle(bytes, data + 3 * 4 * 10000))
                End Sub)
@@ -105,12 +116,16 @@ Public Class FileTests
     Public Sub SpeedExportInterpolatesTheForceAtEachSpeedOfSpeedData()
         Ui.Run(Sub()
                    Clear()
+                   ' A sensor longer than the table's 120 points.
+                   Dim length As Short = test_sensor_length
+                   test_sensor_length = 150
                    Imported("SPEED_A")
                    Dim fichero As String = Path.Combine(TestData.Folder, "SPEED_A.txt")
                    ' The table comes from the averaged speed loop whichever mode is shown.
                    Main.optX_FPT.Checked = True
                    Later(Function() Press("OK"))
                    at.ExportSpeed(fichero)
+                   test_sensor_length = length
                    Assert.Equal(CInt(mode.FPT), modo)
                    Main.optX_FP.Checked = True
                    Dim lines = File.ReadAllLines(fichero)
@@ -141,6 +156,7 @@ Public Class FileTests
                    Later(Function() Press("Cancel"))
                    Main.mnRemoveAll.PerformClick()
                    Assert.Equal(1, total_tests)
+                   Assert.False(Main.cargando)
                    Later(Function() Press("Yes"))
                    Main.mnRemoveAll.PerformClick()
                    Assert.Equal(0, Main.grd.RowCount)

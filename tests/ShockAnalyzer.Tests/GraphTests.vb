@@ -162,6 +162,19 @@ Public Class GraphTests
     End Sub
 
     <Fact>
+    Public Sub AbsoluteSpeedGridLinesStandAtTheirSpeeds()
+        Ui.Run(Sub()
+                   OneTest()
+                   Main.optX_FVP.Checked = True
+                   ' Speed 0 at the left margin of 30 pixels, a line every 50 mm/s.
+                   Dim b As Bitmap = CType(Main.graph.Image, Bitmap)
+                   Dim dots = Function(x As Integer) Enumerable.Range(0, b.Height).Count(Function(y) b.GetPixel(x, y).ToArgb() = ColorTranslator.FromOle(dotlines_color).ToArgb())
+                   Dim line As Integer = CInt(30 + 50 * scaleX)
+                   Assert.True({dots(line - 1), dots(line), dots(line + 1)}.Max() > b.Height \ 4)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ResizedWindowRedrawsToTheNewSize()
         Ui.Run(Sub()
                    OneTest()
@@ -183,6 +196,13 @@ Public Class GraphTests
                    Main.optX_FV.Checked = True
                    ' Speed: the peak speed of 250.9 mm/s.
                    Assert.Equal((width / 2 - 30) / 250.9 * 0.9, scaleX, 1)
+                   ' Stretched, the same whether the temperature chart shows or not.
+                   Main.chkWidth.Checked = True
+                   Dim stretched As Single = scaleX
+                   Main.chkThermocouple.Checked = True
+                   Assert.Equal(stretched, scaleX)
+                   Main.chkWidth.Checked = False
+                   Main.chkThermocouple.Checked = False
                    Main.optX_FPT.Checked = True
                    ' Time: the whole test of 10 s (from the first lap) across the width.
                    Assert.Equal((width - 60) / (at.curr_test_time) * 0.9, scaleX, 0)

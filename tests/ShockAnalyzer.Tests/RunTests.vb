@@ -86,6 +86,8 @@ Public Class RunTests
                    Profile("60,1,20;")
                    Later(Function()
                              If Not frmRunning_visible OrElse status_record <> ST_REC.ST_RECORD OrElse at.counter < 500 Then Return False
+                             ' A position past the listed steps selects none.
+                             frmRunning_.UpdateListPosition(frmRunning_.lst.Items.Count)
                              Raise(frmRunning_, "OnKeyDown", New KeyEventArgs(Keys.Escape))
                              Return True
                          End Function)
@@ -133,6 +135,10 @@ Public Class RunTests
                                 data.chkGenerateFilename.Checked = True
                                 Assert.StartsWith("ACME_X1_", data.txtTestName.Text)
                                 Assert.Contains("Brand: Acme", test_comment)
+                                ' A feature whose name is cleared leaves no gap before the next.
+                                data.grdFeatures.Rows(0).Cells(0).Value = ""
+                                data.chkGenerateFilename.Checked = False
+                                Assert.StartsWith("Year|", GetSetting(app_name, "features", "feature1"))
                                 Return False
                             End Function)
                    Assert.Equal(ST_REC.ST_NODATA, status_record)
@@ -167,7 +173,15 @@ Public Class RunTests
     Public Sub SpeedTestRunsTheMachineUntilStopped()
         Ui.Run(Sub()
                    Machine()
+                   ch_max(0) = 300
                    WithData(Function(data)
+                                ' The gauge keeps the scale the window gave it.
+                                Assert.Equal(300.0F, data.relRPM.Max)
+                                ch_max(0) = 500
+                                ' Each new reading's dial replaces the last, which is let go.
+                                Dim shown As Image = data.relRPM.BackgroundImage
+                                data.relRPM.Value = "10"
+                                Assert.Throws(Of ArgumentException)(Function() shown.Width)
                                 data.txtSpeed.Text = "150"
                                 data.cmdSpeedTest.PerformClick()
                                 Assert.True(last_speed_UU = 150)
@@ -236,6 +250,9 @@ Public Class RunTests
                    WithData(Function(data)
                                 data.btnTempTest.PerformClick()
                                 Assert.True(test_temp)
+                                ' Leaving the name box keeps the machine running.
+                                Raise(data.txtTestName, "OnValidating", New ComponentModel.CancelEventArgs())
+                                Assert.True(WaitFor(Function() Math.Abs(ch_value(CHVEL)) > 500, 10))
                                 tc_warning_level = 1
                                 Assert.True(WaitFor(Function() Not test_temp, 3))
                                 Assert.Equal("Temp Test", data.btnTempTest.Text)

@@ -43,6 +43,8 @@ Public Class SetupTests
                    StartDataTransfer()
                    Pump(1)
                    StopDataTransfer()
+                   ' A sensor longer than twice the pot's travel.
+                   sensor_length = 160
                    WithConfiguration(Sub(f)
                                          f.txtMinPWM.Text = "150"
                                          f.txtSensorLength.Text = "102.3"
@@ -134,7 +136,11 @@ Public Class SetupTests
                    change.txtNewPass.Text = "damper" : change.txtNewPass2.Text = "damper"
                    Later(Function() Press("OK", msg(195)))
                    change.cmdChangePass.PerformClick()
-                   Assert.Equal("damper", GetSetting(app_name, "admin", "engineer"))
+                   ' Stored hashed, it still lets the engineer in.
+                   Assert.DoesNotContain("damper", GetSetting(app_name, "admin", "engineer"))
+                   user = 0
+                   login(1, "damper", msg(182))
+                   Assert.Equal(1S, user)
                    login(2, "administrator", msg(183))
                    Assert.Equal(2S, user)
                    Dim admin As New frmManagePasswords
@@ -144,6 +150,18 @@ Public Class SetupTests
                    admin.cmdDisablePasswords.PerformClick()
                    Assert.False(passEnabled)
                    Assert.Equal("0", GetSetting(app_name, "admin", "password_enabled"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ReportedThermocoupleOffsetIsShown()
+        Ui.Run(Sub()
+                   WithConfiguration(Sub(f)
+                                         Dim offset As Object = f.cmbOffset.SelectedItem
+                                         f.Actualizar("T", 2)
+                                         Assert.Equal(2, f.cmbOffset.SelectedItem)
+                                         f.cmbOffset.SelectedItem = offset
+                                     End Sub)
                End Sub)
     End Sub
 

@@ -6,20 +6,21 @@ Public Module TestData
 
     ''' <summary>
     ''' A CSV in ImportTest's form: two subtests of three laps, the second twice as fast, with a
-    ''' rebound force twice the compression force at the same speed.
+    ''' rebound force twice the compression force at the same speed, over the given seconds, with
+    ''' the given force offset in the column after the force.
     ''' </summary>
-    Public Function MakeCsv(ByVal name As String, Optional ByVal hz1 As Double = 1.0) As String
+    Public Function MakeCsv(ByVal name As String, Optional ByVal hz1 As Double = 1.0, Optional ByVal seconds As Integer = 10, Optional ByVal offset As Integer = 0) As String
         Directory.CreateDirectory(Folder)
         Dim fichero As String = Path.Combine(Folder, name & ".csv")
         Dim sb As New Text.StringBuilder("t;pos;force;multi;offset_force;" & vbCrLf)
         Dim phase As Double
-        For i As Integer = 0 To 9999
-            Dim hz As Double = If(i < 5000, hz1, 2 * hz1)
+        For i As Integer = 0 To seconds * 1000 - 1
+            Dim hz As Double = If(i < seconds * 500, hz1, 2 * hz1)
             phase += 2 * Math.PI * hz * 0.001
             ' The program reads speed as minus the change of position.
             Dim v As Double = 20 * 2 * Math.PI * hz * Math.Sin(phase)
             Dim force As Double = If(v > 0, 0.4, 0.2) * v
-            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.000};{1:0.00};{2:0.00};3,3;0;", i * 0.001, 60 + 20 * Math.Cos(phase), force))
+            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.000};{1:0.00};{2:0.00};3,3;{3};", i * 0.001, 60 + 20 * Math.Cos(phase), force + offset, offset))
         Next
         File.WriteAllText(fichero, sb.ToString())
         Return fichero
@@ -39,8 +40,8 @@ Public Module TestData
     ''' <summary>
     ''' Imports a CSV made by MakeCsv and returns its name.
     ''' </summary>
-    Public Function Imported(ByVal name As String, Optional ByVal hz1 As Double = 1.0) As String
-        Main.ImportTestFile(MakeCsv(name, hz1))
+    Public Function Imported(ByVal name As String, Optional ByVal hz1 As Double = 1.0, Optional ByVal seconds As Integer = 10, Optional ByVal offset As Integer = 0) As String
+        Main.ImportTestFile(MakeCsv(name, hz1, seconds, offset))
         Return name
     End Function
 
