@@ -654,7 +654,16 @@ fin:
         Using rng As New Security.Cryptography.RNGCryptoServiceProvider
             rng.GetBytes(salt)
         End Using
-        Return "pbkdf2$" & Convert.ToBase64String(salt) & "$" & Convert.ToBase64String(New Security.Cryptography.Rfc2898DeriveBytes(password, salt, 10000).GetBytes(32))
+        Return "pbkdf2$" & Convert.ToBase64String(salt) & "$" & PasswordKey(password, salt)
+    End Function
+
+    ''' <summary>
+    ''' The PBKDF2 key of a password and its salt, in Base64, as HashPassword stores it.
+    ''' </summary>
+    Private Function PasswordKey(ByVal password As String, ByVal salt() As Byte) As String
+        Using pbkdf2 As New Security.Cryptography.Rfc2898DeriveBytes(password, salt, 10000)
+            Return Convert.ToBase64String(pbkdf2.GetBytes(32))
+        End Using
     End Function
 
     ''' <summary>
@@ -664,7 +673,7 @@ fin:
     Public Function PasswordMatches(ByVal password As String, ByVal stored As String) As Boolean
         Dim parts() As String = Split(stored, "$")
         If parts.Length <> 3 OrElse parts(0) <> "pbkdf2" Then Return password = stored
-        Return Convert.ToBase64String(New Security.Cryptography.Rfc2898DeriveBytes(password, Convert.FromBase64String(parts(1)), 10000).GetBytes(32)) = parts(2)
+        Return PasswordKey(password, Convert.FromBase64String(parts(1))) = parts(2)
     End Function
 
     ''' <summary>
