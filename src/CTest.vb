@@ -343,8 +343,8 @@ Public Class CTest
         For j = 0 To test_length
             ' Samples with raw position <= 0 (stored marks) do not update the filters, so the
             ' previous posf and force are written again.
-            If channels(j, 0) > 0 Then
-                posf_list(0) = channels(j, 0)
+            If channels(j, CHPOS) > 0 Then
+                posf_list(0) = channels(j, CHPOS)
                 For count = 1 To filter_size
                     ' The first sample fills every stage with its own value, so the output
                     ' does not ramp up from zero.
@@ -356,7 +356,7 @@ Public Class CTest
                 Next count
                 posf = posf_list(filter_size) - test_center
 
-                fuerza_lc_list(0) = channels(j, 1)
+                fuerza_lc_list(0) = channels(j, CHCELL)
                 Dim p2 As Integer = filter_size - load_cell_delay
                 If p2 < 0 Then p2 = 0
                 For count = 1 To p2
@@ -373,11 +373,11 @@ Public Class CTest
             ' samples gives +50.
             smp = -(posf - posf_prev) / 0.001
             posf_prev = posf
-            channels(j, 3) = posf
-            channels(j, 4) = force
+            channels(j, CHPOS_F) = posf
+            channels(j, CHCELL_F) = force
 
             ' Column 5 of sample 0 is left as loaded, because there is no previous position.
-            If j > 0 Then channels(j, 5) = smp
+            If j > 0 Then channels(j, CHVEL) = smp
             es_primero = False
         Next j
 
@@ -508,7 +508,7 @@ Public Class CTest
         ' Skips forward to the next lap start reported by the state machine, so the new
         ' subtest begins on a lap boundary. The ByRef pos_max returns that sample.
         Do While cnt_pos < test_length
-            posf = channels(cnt_pos, 3)
+            posf = channels(cnt_pos, CHPOS_F)
             state_machine.IsPositionMax(posf)
             If state_machine.NewLap Then Exit Do
             cnt_pos += 1
@@ -533,15 +533,15 @@ Public Class CTest
         pos_start += 1
         Dim speed_cur As Single, speed_pos As Single
         Dim s As Long
-        Dim round_curr As Single = channels(pos_start, 3)
+        Dim round_curr As Single = channels(pos_start, CHPOS_F)
         Do
             pos_start += 1
-            speed_pos = channels(pos_start, 3)
+            speed_pos = channels(pos_start, CHPOS_F)
         Loop While (pos_start < test_length And speed_pos >= round_curr)
         s = pos_start
-        Dim pos_dist As Single = channels(s, 3)
+        Dim pos_dist As Single = channels(s, CHPOS_F)
         Do
-            speed_pos = channels(s, 3)
+            speed_pos = channels(s, CHPOS_F)
             speed_cur = pos_dist - speed_pos     ' find lowest speed
             s += 1
             If (speed_cur < 0) Then
@@ -579,18 +579,18 @@ Public Class CTest
             j = Math.Truncate(muestra)
             nueva_muestra = muestra - j
             j += start_sample
-            position_curr = channels(j, 3)
+            position_curr = channels(j, CHPOS_F)
             ' When i = MAX_INTERP this reads end_sample + 1, so channels needs a row past
             ' end_sample.
-            position_next = channels(j + 1, 3)
+            position_next = channels(j + 1, CHPOS_F)
             position_ajustada = position_curr * (1 - nueva_muestra) + position_next * nueva_muestra
 
-            force_curr = channels(j, 4)
-            force_next = channels(j + 1, 4)
+            force_curr = channels(j, CHCELL_F)
+            force_next = channels(j + 1, CHCELL_F)
             force_ajustada = force_curr * (1 - nueva_muestra) + force_next * nueva_muestra
 
-            speed_curr = channels(j, 5)
-            speed_next = channels(j + 1, 5)
+            speed_curr = channels(j, CHVEL)
+            speed_next = channels(j + 1, CHVEL)
             speed_ajustada = speed_curr * (1 - nueva_muestra) + speed_next * nueva_muestra
 
             ' Force is spring-compensated before it is summed, so the averages include
@@ -700,12 +700,12 @@ Public Class CTest
                 Select Case pos
 
                     Case pd
-                        channels(channel_num, 2) = CSng(Val(leido))
+                        channels(channel_num, CHTMP) = CSng(Val(leido))
 
                     Case pa
-                        channels(channel_num, 0) = CSng(Val(leido))
+                        channels(channel_num, CHPOS) = CSng(Val(leido))
                     Case pb
-                        channels(channel_num, 1) = CSng(Val(leido) - s_p)
+                        channels(channel_num, CHCELL) = CSng(Val(leido) - s_p)
                     Case pe
                         leido = leido.Replace(",", ";")
                         ' Commas become ";" to match the stored multi format. The last row's
@@ -713,7 +713,7 @@ Public Class CTest
                         m.Cells("multi").Value = leido
                     Case pc
                         s_p = CInt(Val(leido))
-                        channels(channel_num, 1) = channels(channel_num, 1) - s_p
+                        channels(channel_num, CHCELL) = channels(channel_num, CHCELL) - s_p
                 End Select
                 leido = param
             Next
@@ -1079,15 +1079,15 @@ no_tant_fum_fum:
 
             Print(1, Format(CSng(current_tick) * 0.001, "0.000") & separado)
             Print(1, CStr(current_subtest + 1) & separado)
-            Print(1, channels(position, 3) & separado) 'Print "position"
-            Print(1, channels(position, 5) & separado)
-            Print(1, channels(position, 4) & separado)  'Print "FORCE"
-            Print(1, ToUserUnits(channels(position, 2), UT.TEMP) & separado)
+            Print(1, channels(position, CHPOS_F) & separado) 'Print "position"
+            Print(1, channels(position, CHVEL) & separado)
+            Print(1, channels(position, CHCELL_F) & separado)  'Print "FORCE"
+            Print(1, ToUserUnits(channels(position, CHTMP), UT.TEMP) & separado)
             ' This extra separator matches the double separator at the end of the header line.
             Print(1, separado) 'temp is tricky
             If export_raw Then Print(1, current_tick & separado)
-            If export_raw Then Print(1, channels(position, 0) & separado)
-            If export_raw Then Print(1, ToUserUnits(channels(position, 1), UT.FORCE) & separado) ' force
+            If export_raw Then Print(1, channels(position, CHPOS) & separado)
+            If export_raw Then Print(1, ToUserUnits(channels(position, CHCELL), UT.FORCE) & separado) ' force
             Print(1, vbCrLf)
             current_tick += 1
         Next position
@@ -1149,8 +1149,8 @@ no_tant_fum_fum:
         Dim max_value As Single, k As Integer
         Dim r As Boolean
         For k = 1 To test_length
-            tmp_sum += channels(k, 0)
-            If channels(k, 0) > max_value Then max_value = channels(k, 0)
+            tmp_sum += channels(k, CHPOS)
+            If channels(k, CHPOS) > max_value Then max_value = channels(k, CHPOS)
         Next k
         If tmp_sum < max_value * test_length * 0.2 Then r = True
         Return r
@@ -1170,8 +1170,8 @@ no_tant_fum_fum:
         n = final - inicio
         If n <= 0 Then Exit Sub        'no data
         For j = inicio To final - 1
-            m = ToUserUnits(channels(j, 1) * IIf(invert_cell, -1, 1), UT.FORCE)
-            pos = ToUserUnits(channels(j, 3), UT.POS)
+            m = ToUserUnits(channels(j, CHCELL) * IIf(invert_cell, -1, 1), UT.FORCE)
+            pos = ToUserUnits(channels(j, CHPOS_F), UT.POS)
             mx += pos : my += m
             mx2 += pos * pos : my2 += m * m
             mxy += pos * m
@@ -1198,21 +1198,21 @@ no_tant_fum_fum:
         Dim i As Long
         Dim posf As Single
         For i = 0 To test_length - 1
-            posf = channels(i, 0)
+            posf = channels(i, CHPOS)
             If posf > 0 Then
                 If posf > MaxPosT Then MaxPosT = posf
                 If posf < min_pos Then min_pos = posf
-                Dim s As Single = channels(i, 4)
+                Dim s As Single = channels(i, CHCELL_F)
                 If s > Fcom Then Fcom = s
                 If -s > Ften Then Ften = -s
-                Dim t As Single = channels(i, 2)
+                Dim t As Single = channels(i, CHTMP)
                 If t > maxtemp Then maxtemp = t
                 If t < mintemp Then mintemp = t
 
                 CalcCompensation(s, posf)
                 If s > Fcom_comp Then Fcom_comp = s
                 If -s > Ften_comp Then Ften_comp = -s
-                Dim speed_i As Single = channels(i, 5)
+                Dim speed_i As Single = channels(i, CHVEL)
                 If speed_i > maxSpeed Then maxSpeed = speed_i
                 If -speed_i > minSpeed Then minSpeed = -speed_i
 
@@ -1239,11 +1239,11 @@ no_tant_fum_fum:
         Fcom_comp = 0 : Ften_comp = 0
         For tic = 0 To test_length - 1
             ' channels updated with slope and offset applied
-            speed = channels(tic, 3)
+            speed = channels(tic, CHPOS_F)
             ' Fcom here keeps the largest positive force, and Ften the largest negative force
             ' as a magnitude.
             If speed > 0 Then
-                force = channels(tic, 4)
+                force = channels(tic, CHCELL_F)
 
                 If force > Fcom Then Fcom = force
                 If -force > Ften Then Ften = -force
@@ -1263,7 +1263,7 @@ no_tant_fum_fum:
         min_pos = 10000
         ' Fills thr_filter + 1 entries with the raw position of sample 1 of at.
         For k As Integer = 0 To thr_filter
-            pos_filter(k) = at.channels(1, 0)
+            pos_filter(k) = at.channels(1, CHPOS)
         Next k
     End Sub
 
@@ -1318,7 +1318,7 @@ no_tant_fum_fum:
             Exit Sub
         End If
         last_pos = pos
-        channels(pos, 0) = -(curr_subtest + 1)        ' last mark stored
+        channels(pos, CHPOS) = -(curr_subtest + 1)        ' last mark stored
 
     End Sub
 
@@ -1344,10 +1344,10 @@ no_tant_fum_fum:
         ' checked, so a real change is accepted one sample later.
         If counter > 2 And dirty_speed = False Then
             ' detect dirty data caused by electrical noise
-            Dim tmp_speed As Single = channels(counter - 1, 5)
-            If Math.Abs(state_machine.ch_value(5)) > Math.Abs(tmp_speed) * 2 Or Math.Abs(state_machine.ch_value(5)) < Math.Abs(tmp_speed) * 0.5 Then
+            Dim tmp_speed As Single = channels(counter - 1, CHVEL)
+            If Math.Abs(state_machine.ch_value(CHVEL)) > Math.Abs(tmp_speed) * 2 Or Math.Abs(state_machine.ch_value(CHVEL)) < Math.Abs(tmp_speed) * 0.5 Then
                 ' Recover last "good speed" value
-                state_machine.ch_value(5) = tmp_speed
+                state_machine.ch_value(CHVEL) = tmp_speed
                 dirty_speed = True
             End If
         Else
@@ -1356,14 +1356,14 @@ no_tant_fum_fum:
         ' Peaks are taken only after the first 2 samples of a subtest and while data is
         ' present.
         If pos_rel > 2 And state_machine.status_record <> state_machine.ST_REC.ST_NODATA Then
-            temp = state_machine.ch_value(2) 'Save sample temp value
+            temp = state_machine.ch_value(CHTMP) 'Save sample temp value
 
             CheckLimits()
             'temporary values updated;now update peak values:
 
-            If state_machine.ch_value(5) > pfv_speed_max(curr_subtest) Then pfv_speed_max(curr_subtest) = state_machine.ch_value(5)
-            If -state_machine.ch_value(5) > pfv_speed_min(curr_subtest) Then pfv_speed_min(curr_subtest) = -state_machine.ch_value(5)
-            Dim f As Single = state_machine.ch_value(4)
+            If state_machine.ch_value(CHVEL) > pfv_speed_max(curr_subtest) Then pfv_speed_max(curr_subtest) = state_machine.ch_value(CHVEL)
+            If -state_machine.ch_value(CHVEL) > pfv_speed_min(curr_subtest) Then pfv_speed_min(curr_subtest) = -state_machine.ch_value(CHVEL)
+            Dim f As Single = state_machine.ch_value(CHCELL_F)
             If f > pfv_force_max(curr_subtest) Then pfv_force_max(curr_subtest) = f
             If -f > pfv_force_min(curr_subtest) Then pfv_force_min(curr_subtest) = -f
             If temp > pfv_temp(curr_subtest) Then pfv_temp(curr_subtest) = temp
@@ -1466,7 +1466,7 @@ no_tant_fum_fum:
         'Find test center
         For i = 0 To test_length - 1
 
-            f = channels(i, 3)
+            f = channels(i, CHPOS_F)
             If f > 0 Then
                 If f > MaxPosT Then MaxPosT = f
                 If f < min_pos Then min_pos = f
@@ -1478,7 +1478,7 @@ no_tant_fum_fum:
         If Math.Abs(test_center) > 1 Then
             pot_pos_mid += temp
             For j = 0 To test_length - 1
-                channels(j, 3) = channels(j, 3) - temp
+                channels(j, CHPOS_F) = channels(j, CHPOS_F) - temp
             Next j
             For curr_subtest = 0 To number_of_subtests - 1
                 For senyal = 0 To 119
@@ -1717,12 +1717,12 @@ no_tant_fum_fum:
         ' Here: initialize the first values of filter vectors  (skip noise)
         counter = 1
         counter = 20
-        Dim position As Single = channels(counter, 3)
+        Dim position As Single = channels(counter, CHPOS_F)
         ' set saved value before search true start
         state_machine.IsPositionMax(position)
         state_machine.NewLap = False
         While counter < test_length And Not state_machine.NewLap
-            position = channels(counter, 3)
+            position = channels(counter, CHPOS_F)
             state_machine.IsPositionMax(position)
             counter += 1
         End While
@@ -1770,10 +1770,10 @@ no_tant_fum_fum:
             ' When not averaging, a load-cell value repeated from the previous sample is
             ' replaced by the mean of its two neighbours. At the last sample this reads row
             ' test_length, which exists because of the ReDim in LoadTest.
-            If channels(counter, 1) = channels(counter - 1, 1) Then channels(counter, 1) = (channels(counter - 1, 1) + channels(counter + 1, 1)) / 2
+            If channels(counter, CHCELL) = channels(counter - 1, CHCELL) Then channels(counter, CHCELL) = (channels(counter - 1, CHCELL) + channels(counter + 1, CHCELL)) / 2
         End If
 
-        temp_sample = channels(counter, 2)
+        temp_sample = channels(counter, CHTMP)
         If pos_rel < 5 Then
             temp = temp_sample
         Else
@@ -1783,14 +1783,14 @@ no_tant_fum_fum:
             temp = (temp * tc_filter + temp_sample) / (tc_filter + 1)
         End If
 
-        pos_raw = channels(counter, 0)
+        pos_raw = channels(counter, CHPOS)
         ' A negative raw value is a stored mark, not a position, so the previous position is
         ' used in its place.
         If pos_raw < 0 Then pos_raw = prev_position
 
-        force = channels(counter, 4)
+        force = channels(counter, CHCELL_F)
 
-        position = channels(counter, 3)
+        position = channels(counter, CHPOS_F)
         'speed=(Position-prev_position)/(1/sample_freq)
         curr_position = position - test_center
         speed = -(curr_position - prev_position) / 0.001

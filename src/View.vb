@@ -727,11 +727,11 @@ Module view
 
         ' Negative values in channel 0 are markers, not samples. They are skipped and only counted
         ' as turns.
-        While ((counter < at.test_length) And (at.channels(counter, 0) < 0))
+        While ((counter < at.test_length) And (at.channels(counter, CHPOS) < 0))
 
             ' A marker counts as a turn only after more than one point of the current stretch, and
             ' only when its magnitude is at least the current subtest number.
-            If (at.channels(counter, 0) < 0) AndAlso ((pos_rel > 1) And ((-at.channels(counter, 0)) >= curr_subtest)) Then
+            If (at.channels(counter, CHPOS) < 0) AndAlso ((pos_rel > 1) And ((-at.channels(counter, CHPOS)) >= curr_subtest)) Then
                 curr_turn += 1
 
                 ' In files of version "2.0", turns past the subtest's count stop drawing unless
@@ -747,10 +747,10 @@ Module view
         End While
 
         ' Channel columns are 3 position, 4 force, 5 speed and 2 temperature.
-        data.posf = at.channels(counter, 3)
-        data.force = at.channels(counter, 4)
-        data.speed = at.channels(counter, 5)
-        data.temp = at.channels(counter, 2)
+        data.posf = at.channels(counter, CHPOS_F)
+        data.force = at.channels(counter, CHCELL_F)
+        data.speed = at.channels(counter, CHVEL)
+        data.temp = at.channels(counter, CHTMP)
 
         at.CalcCompensation(data.force, data.posf)
 
@@ -886,7 +886,7 @@ Module view
         ' Time starts at 0 at curr_test_start and advances 1 ms per sample.
         For d As Long = at.curr_test_start To at.curr_test_end - 1
             x = GetX_temp(t1)
-            temp = ToUserUnits(at.channels(d, 2), UT.TEMP)
+            temp = ToUserUnits(at.channels(d, CHTMP), UT.TEMP)
 
             y = GetY_temp(temp)
 
@@ -932,12 +932,12 @@ Module view
         If ptr > at.test_length Then ptr = at.test_length
 
         If at.channels Is Nothing Then Exit Sub
-        vel = ToUserUnits(IIf(modo = 3, at.channels(ptr, 3), at.channels(ptr, 5)), IIf(modo = 3, UT.POS, UT.VEL))
+        vel = ToUserUnits(IIf(modo = 3, at.channels(ptr, CHPOS_F), at.channels(ptr, CHVEL)), IIf(modo = 3, UT.POS, UT.VEL))
         label_h = IIf(modo = 3, "Posf", "Vel")
         ax = IIf(modo = 3, str_pos, str_speed)
 
 
-        force = ToUserUnits(at.channels(ptr, 4), UT.FORCE)
+        force = ToUserUnits(at.channels(ptr, CHCELL_F), UT.FORCE)
         With frmMain
             y3 = .graph.Top + oy - (vel * scale_pos)
             If y3 < (.graph.Top + .graph.Height) Then

@@ -150,7 +150,7 @@ Friend Class frmData
         ' skipped while it is hidden.
         If Not Me.Visible Then Exit Sub
         relRPM.Value = myFormat(speed_RPM, 0)
-        relRPM.Value1 = myFormat(ToUserUnits(ch_value(4), UT.FORCE), dec_force)
+        relRPM.Value1 = myFormat(ToUserUnits(ch_value(CHCELL_F), UT.FORCE), dec_force)
         txtTemp.Text = GetTempStr()
         txtTemp.BackColor = state_machine.GetTempColor()
         ' The text turns black on a red background so it stays readable.

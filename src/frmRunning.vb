@@ -125,7 +125,7 @@ Public Class frmRunning
     'Called whenever a new sample is received
     Public Sub AddSample(ByVal position As Single)
 
-        graph.CheckMaxs(position, state_machine.ch_value(4))
+        graph.CheckMaxs(position, state_machine.ch_value(CHCELL_F))
 
     End Sub
 
@@ -168,7 +168,7 @@ Public Class frmRunning
         ' A cold part overrides the wait/record banner with the temperature on blue.
         If cold_TC Then
 
-            mss = "Cold (" & Int(state_machine.ch_value(2)) & str_temp & ")"
+            mss = "Cold (" & Int(state_machine.ch_value(CHTMP)) & str_temp & ")"
             bck = Brushes.Blue
 
         End If

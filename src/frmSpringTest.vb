@@ -120,8 +120,8 @@ Public Class frmSpringTest
 
             End If
         Else
-            Dim cOffset As Single = ch_value(3)
-            Dim cSlope As Single = ch_value(4)
+            Dim cOffset As Single = ch_value(CHPOS_F)
+            Dim cSlope As Single = ch_value(CHCELL_F)
          
             graph.CheckMaxs(cOffset, cSlope)
         
@@ -162,12 +162,12 @@ Public Class frmSpringTest
 
         If nor <= 0 Then Exit Sub
 
-        minx = at.channels(inicio, 3)
+        minx = at.channels(inicio, CHPOS_F)
 
         For i = inicio To final - 1
 
-            vx = at.channels(i, 3)
-            vy = at.channels(i, 4)
+            vx = at.channels(i, CHPOS_F)
+            vy = at.channels(i, CHCELL_F)
 
             If vx < minx Then minx = vx
             If vx > maxx Then maxx = vx

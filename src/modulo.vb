@@ -723,7 +723,7 @@ fin:
         Dim temp As Single
         ' Channel 2 is used unless IR_com(0) is positive, in which case the IR reading replaces
         ' it.
-        temp = ch_value(2)
+        temp = ch_value(CHTMP)
         'en 1000 lo maximo es 999
         If IR_com(0) > 0 Then
             temp = ExtComms.COMM_Get_CH_Value(COMMS_ENUM.COMM_IR0, 0)
