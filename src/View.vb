@@ -21,9 +21,9 @@ Module view
 
         ' The spring line applies only to position mode, width only to the speed modes, and
         ' averaging to modes 0 to 2.
-        frmMain.chkSpring.Enabled = (modo = 0)
-        frmMain.chkWidth.Enabled = (modo = 2) Or (modo = 1)
-        frmMain.chkAverage.Enabled = (modo = 0) Or (modo = 2) Or (modo = 1)
+        frmMain.chkSpring.Enabled = (modo = mode.FP)
+        frmMain.chkWidth.Enabled = (modo = mode.FV) Or (modo = mode.FVP)
+        frmMain.chkAverage.Enabled = (modo = mode.FP) Or (modo = mode.FV) Or (modo = mode.FVP)
         ' Pens are rebuilt on each redraw so they pick up the current colour settings.
         pv = New Pen(ColorTranslator.FromOle(dotLines_Color))
         py = New Pen(ColorTranslator.FromOle(temp_Color), 2)
@@ -81,13 +81,13 @@ Module view
         'dibuja la pantalla
         frmMain.Cursor = Cursors.WaitCursor
 
-        If (should_I_do_Average()) Or (modo = 5) Then
+        If (should_I_do_Average()) Or (modo = mode.PFV) Then
             grosor = thickness
         Else
             grosor = 1
         End If
 
-        If (modo = 0) Or (modo = 2) Then
+        If (modo = mode.FP) Or (modo = mode.FV) Then
             ' Position and signed speed are drawn around a centred origin; other modes start at
             ' the left margin. With width 800: centred gives ox = 400 and ax = 370, otherwise ox =
             ' 30 and ax = 740.
@@ -96,7 +96,7 @@ Module view
             ox = ml
         End If
         ax = im.Width - ox - ml
-        If (modo = 3) Or (modo = 4) Then
+        If (modo = mode.FPT) Or (modo = mode.FVT) Then
             ox += offsetx * scaleX
         End If
         ay = im.Height / 2               'centro de la y
@@ -145,7 +145,7 @@ Module view
 
         If thermocouple Then
             oy = oy_temp
-            modo = 3
+            modo = mode.FPT
             mleft = ml
             ' The temperature chart width goes to the local ax; CalcScales keeps the main chart's.
             ax = im.Width - mleft - ml
@@ -154,11 +154,11 @@ Module view
         End If
         pv.DashStyle = Drawing2D.DashStyle.Dot
 
-        If (modo = 2 Or modo = 1) And stretch Then
+        If (modo = mode.FV Or modo = mode.FVP) And stretch Then
             'no dibuja nada, se escala dinamicamente para adaptarse
         Else
             vel = 0
-            If modo = 1 Then pright = ax - ox
+            If modo = mode.FVP Then pright = ax - ox
             For x = pleft To pright Step delta
 
                 Dim gx As Integer = GetX(vel)
@@ -166,7 +166,7 @@ Module view
 
                 gr.DrawLine(pv, x + mleft, 0, x + mleft, im.Height)
                 gr.DrawString(myFormat(vel, dec_speed), fnt, br, x + mleft, oy)
-                If (modo = 0 Or modo = 2) Then
+                If (modo = mode.FP Or modo = mode.FV) Then
                     gr.DrawLine(pv, mleft - x, 0, mleft - x, im.Height)
                     gr.DrawString(myFormat(-vel, dec_speed), fnt, br, mleft - x, oy)
                 End If
@@ -175,9 +175,9 @@ Module view
         End If
         st = ""
         Select Case modo
-            Case 0 : st = str_pos
-            Case 1, 2 : st = str_speed
-            Case 3, 4 : st = "s"
+            Case mode.FP : st = str_pos
+            Case mode.FVP, mode.FV : st = str_speed
+            Case mode.FPT, mode.FVT : st = "s"
         End Select
         gr.DrawString(st, fnt, br, mleft, oy + 10)
 
@@ -229,7 +229,7 @@ Module view
 
         '----------- segunda mitad
 
-        If modo = 3 Or modo = 4 Then
+        If modo = mode.FPT Or modo = mode.FVT Then
             Dim br_target As Brush
             If imprimiendo Then
                 br_target = Brushes.DarkOrange
@@ -252,7 +252,7 @@ Module view
                 vel += step_pos
             Next
 
-            gr.DrawString(IIf(modo = 4, str_speed, str_pos), fnt, br_target, im.Width - 10, oy - 7, sf)
+            gr.DrawString(IIf(modo = mode.FVT, str_speed, str_pos), fnt, br_target, im.Width - 10, oy - 7, sf)
 
         End If
 
@@ -323,7 +323,7 @@ Module view
 
     Private Function should_I_do_Average() As Boolean
         ' Time modes 3 and 4 are never averaged.
-        should_I_do_Average = (Average Or AverageLoops()) And modo <> 3 And modo <> 4
+        should_I_do_Average = (Average Or AverageLoops()) And modo <> mode.FPT And modo <> mode.FVT
     End Function
     Public Sub CalcScales()
         Dim n2 As Single, n4 As Single
@@ -340,7 +340,7 @@ Module view
         vel_pos = ToUserUnits(MaxPosT, UT.POS)
 
 
-        If modo = 0 Then
+        If modo = mode.FP Then
             'escala x
             If vel_pos < 0.001 Then vel_pos = 0.001
             scaleX = ax / vel_pos
@@ -348,7 +348,7 @@ Module view
         End If
 
         If MaxSecT < 0.1 Then MaxSecT = 0.1
-        If modo = 3 Or modo = 4 Then
+        If modo = mode.FPT Or modo = mode.FVT Then
             ' Zoom stretches the time axis, and the step is sized for the visible span MaxSecT /
             ' zoom.
             scaleX = ax / MaxSecT * zoom
@@ -366,7 +366,7 @@ Module view
         vel = ToUserUnits(MaxSpeedT, UT.VEL)
         If vel < 0.1 Then vel = 0.1
 
-        If modo = 2 Or modo = 1 Or modo = 5 Then
+        If modo = mode.FV Or modo = mode.FVP Or modo = mode.PFV Then
             scaleX = ax / vel
             stepX = CalcStep(vel)
 
@@ -407,7 +407,7 @@ Module view
         step_cell = CalcStep(n2 / zoom)
         '--------- escala y del segundo eje (velocidad o posición)
 
-        If modo = 3 Then
+        If modo = mode.FPT Then
             ' Returning here also skips the zoom on scale_cell and the temperature scale below.
             If vel_pos = 0 And Average Then Exit Sub
             If vel_pos < 0.001 Then vel_pos = 0.001
@@ -415,7 +415,7 @@ Module view
             step_pos = CalcStep(vel_pos)
             If step_pos < 0.01 Then step_pos = 0.01
         End If
-        If modo = 4 Then
+        If modo = mode.FVT Then
             If vel < 0.001 Then vel = 0.001
             scale_pos = ay / vel * 0.9
             step_pos = CalcStep(vel)
@@ -440,7 +440,7 @@ Module view
 
     End Sub
     Private Function AverageLoops() As Boolean
-        AverageLoops = frmMain.chkAverageLoops.Checked = True And (modo = 2 Or modo = 1)
+        AverageLoops = frmMain.chkAverageLoops.Checked = True And (modo = mode.FV Or modo = mode.FVP)
 
     End Function
     Public Sub DrawGraphs(ByVal im As Image, ByVal gr As Graphics, Optional ByVal solo_ensayo_numero_ As Integer = -1)
@@ -457,7 +457,7 @@ Module view
         End If
 
         ' Mode 5 draws every row ticked in the "view" column and skips the normal traces.
-        If modo = 5 Then
+        If modo = mode.PFV Then
             current_test = 0
             While current_test < total_tests
                 If frmMain.grd.Item("view", current_test).Value Then
@@ -529,7 +529,7 @@ Module view
         ' the spring line is drawn at most once.
         While counter < at.curr_test_end
             pos_rel = 0
-            If draw And stretch And (modo = 2 Or modo = 1) Then
+            If draw And stretch And (modo = mode.FV Or modo = mode.FVP) Then
                 CalcScales()
             End If
 
@@ -570,7 +570,7 @@ Module view
                 line_y1 = GetY_force(ToUserUnits(fmax, UT.FORCE))
             End If
 
-            If draw And modo = 0 And frmMain.chkSpring.Checked Then
+            If draw And modo = mode.FP And frmMain.chkSpring.Checked Then
                 gr.DrawLine(pa, ox + line_origin, line_y0, ox + line_end, line_y1)
             End If
 
@@ -790,7 +790,7 @@ Module view
         yv = GetY_force(s.force)
         ' This is the second trace on the right axis: position in mode 3, speed otherwise, scaled
         ' by scale_pos.
-        previous_yv = oy - (IIf((modo = 3), s.posf, s.speed) * scale_pos)
+        previous_yv = oy - (IIf((modo = mode.FPT), s.posf, s.speed) * scale_pos)
 
         ' The static last point persists across calls and tests. resetDibuja makes the current
         ' point the start of a new trace, with no connecting line.
@@ -799,7 +799,7 @@ Module view
         End If
         ' Nothing is drawn until pos_rel exceeds 1; earlier calls only record the start point.
         If pos_rel > 1 Then
-            If modo = 3 Or modo = 4 Then
+            If modo = mode.FPT Or modo = mode.FVT Then
                 ' change draws one gold segment and is then cleared.
                 If change Then
                     gr.DrawLine(Pens.Gold, last_x, last_y2, xv, previous_yv)
@@ -818,7 +818,7 @@ Module view
             End If
             If gr IsNot Nothing Then
                 gr.DrawLine(pr, last_x, last_y, xv, yv)
-                If (show_turn_marks And subtest_changed) Or ((modo = 5) And show_circles_PFV) Then
+                If (show_turn_marks And subtest_changed) Or ((modo = mode.PFV) And show_circles_PFV) Then
                     gr.DrawEllipse(pr, xv - 3, yv - 3, 6, 6)
                     If last_point Then
                         gr.DrawEllipse(pr, last_x - 3, last_y - 3, 6, 6)
@@ -904,7 +904,7 @@ Module view
     Public Sub UpdateCursor(ByVal x As Integer)
         Dim ptr_lin1 As Long
 
-        If (modo <> 3) And (modo <> 4) Or at Is Nothing Then
+        If (modo <> mode.FPT) And (modo <> mode.FVT) Or at Is Nothing Then
             HideCursor()
             Exit Sub
         End If
@@ -932,9 +932,9 @@ Module view
         If ptr > at.test_length Then ptr = at.test_length
 
         If at.channels Is Nothing Then Exit Sub
-        vel = ToUserUnits(IIf(modo = 3, at.channels(ptr, CHPOS_F), at.channels(ptr, CHVEL)), IIf(modo = 3, UT.POS, UT.VEL))
-        label_h = IIf(modo = 3, "Posf", "Vel")
-        ax = IIf(modo = 3, str_pos, str_speed)
+        vel = ToUserUnits(IIf(modo = mode.FPT, at.channels(ptr, CHPOS_F), at.channels(ptr, CHVEL)), IIf(modo = mode.FPT, UT.POS, UT.VEL))
+        label_h = IIf(modo = mode.FPT, "Posf", "Vel")
+        ax = IIf(modo = mode.FPT, str_pos, str_speed)
 
 
         force = ToUserUnits(at.channels(ptr, CHCELL_F), UT.FORCE)
@@ -988,11 +988,11 @@ Module view
     Private Function GetXvalue(ByVal s As state_machine.SAMPLE) As Double
         Dim value As Double
         Select Case modo
-            Case 3, 4 : value = time_val
-            Case 0 : value = s.posf
-            Case 2 : value = s.speed
-            Case 1 : value = Math.Abs(s.speed)
-            Case 5 : value = Math.Abs(s.speed)
+            Case mode.FPT, mode.FVT : value = time_val
+            Case mode.FP : value = s.posf
+            Case mode.FV : value = s.speed
+            Case mode.FVP : value = Math.Abs(s.speed)
+            Case mode.PFV : value = Math.Abs(s.speed)
 
         End Select
         GetXvalue = value
