@@ -129,7 +129,7 @@ Public Class CTest
     ''' </summary>
     Public Sub New(filename As String)
         '---- Results and Averaged data
-        max_test_length = maxLengthTime * 1000
+        max_test_length = maxLengthTime * SAMPLES_PER_SECOND
 
         mintemp = 10000
 
@@ -302,7 +302,7 @@ Public Class CTest
 
         Dim r As DataGridViewRow = frmMain.grd.Rows(frmMain.grd.Rows.Count - 1)
 
-        ReDim channels(maxLengthTime * 1000, 6)
+        ReDim channels(maxLengthTime * SAMPLES_PER_SECOND, 6)
         frmMain.cargando = True
         r.Cells("view").Value = True
         r.Cells("name").Value = nombre
@@ -371,7 +371,7 @@ Public Class CTest
 
             ' The sample period is 1 ms, so the speed is per second. A drop of 0.05 between
             ' samples gives +50.
-            smp = -(posf - posf_prev) / 0.001
+            smp = -(posf - posf_prev) / DT
             posf_prev = posf
             channels(j, CHPOS_F) = posf
             channels(j, CHCELL_F) = force
@@ -467,7 +467,7 @@ Public Class CTest
                 draw = True
             End If
             If curr_lap = 1 Then
-                test_first_loop_sample = max_time / 0.001
+                test_first_loop_sample = max_time / DT
             End If
             If test_processed = 0 AndAlso draw Then prepareAveragesLoop(prev_mark_pos, pos_max)
             prev_mark_pos = pos_max
@@ -1077,7 +1077,7 @@ no_tant_fum_fum:
                 current_subtest += 1
             End If
 
-            Print(1, Format(CSng(current_tick) * 0.001, "0.000") & separado)
+            Print(1, Format(CSng(current_tick) * DT, "0.000") & separado)
             Print(1, CStr(current_subtest + 1) & separado)
             Print(1, channels(position, CHPOS_F) & separado) 'Print "position"
             Print(1, channels(position, CHVEL) & separado)
@@ -1281,7 +1281,7 @@ no_tant_fum_fum:
         If curr_test_start > test_length Then curr_test_start = test_length
         curr_test_end = test_length
         curr_test_len = curr_test_end
-        curr_test_time = curr_test_len * 0.001
+        curr_test_time = curr_test_len * DT
         curr_test_turns = st_turns(0)
         If subtest_filter >= 0 Then
             ' filter one specific subtest
@@ -1295,7 +1295,7 @@ no_tant_fum_fum:
                 curr_test_end = at.test_length
             End If
             curr_test_len = curr_test_end - curr_test_start
-            curr_test_time = curr_test_len * 0.001
+            curr_test_time = curr_test_len * DT
             UpdateTestTurns(subtest_filter)
         End If
 
@@ -1793,7 +1793,7 @@ no_tant_fum_fum:
         position = channels(counter, CHPOS_F)
         'speed=(Position-prev_position)/(1/sample_freq)
         curr_position = position - test_center
-        speed = -(curr_position - prev_position) / 0.001
+        speed = -(curr_position - prev_position) / DT
         If test_processed = 0 Then
         End If
         prev_position = curr_position
@@ -1825,7 +1825,7 @@ no_tant_fum_fum:
         ' Compensation is applied after the peaks above are taken. The pfv_ values therefore
         ' stay uncompensated, and GetPeakForce adds compensation when they are read.
         CalcCompensation(force, position)
-        max_time += 0.001
+        max_time += DT
 
         CheckLimits()
         state_machine.NewLap = False

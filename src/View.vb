@@ -763,7 +763,7 @@ Module view
         If first_pos Then pos = 1
         ' Each drawn sample moves the time axis by 1 ms. Marker samples skipped above do not
         ' advance it.
-        time_val += 0.001
+        time_val += DT
     End Sub
 
     Private Function GetX(ByVal Value As Single) As Integer
@@ -895,7 +895,7 @@ Module view
             If (t1 > 0.002) And (x > lx) Then
                 grtemp.DrawLine(py, lx, ly, x, y)
             End If
-            t1 += 0.001
+            t1 += DT
             lx = x
             ly = y
         Next
@@ -926,7 +926,7 @@ Module view
         ' Samples are taken as 1 ms apart, matching the 0.001 s step in DrawSample and
         ' DrawTempChannel. Example: ox = 30, scaleX = 72 px/s and x = 174 give x0 = 2 s and ptr =
         ' ptr_lin1 + 2000.
-        ptr = ptr_lin1 + (x0 / 0.001)
+        ptr = ptr_lin1 + (x0 / DT)
 
         If ptr < 0 Then ptr = 0
         If ptr > at.test_length Then ptr = at.test_length

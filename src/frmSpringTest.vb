@@ -5,7 +5,7 @@
 Public Class frmSpringTest
 
     Dim spring_counter As Integer
-    Dim SPRING_TEST_MAX_LENGTH As Integer = 1000 * 16
+    Dim SPRING_TEST_MAX_LENGTH As Integer = SAMPLES_PER_SECOND * 16
     Dim SPRING_TEST_CHANNELS As Integer = 1
     Dim loop_spring_test As Short
     Dim graph As New CustomFP

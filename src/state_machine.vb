@@ -342,7 +342,7 @@ Module state_machine
         If speed_counter > 1.0F Then
             ' speed_counter counts samples since the last lap, at 1 ms per sample. Example: 500
             ' samples is 0.5 s per cycle, or 120 RPM.
-            speed_RPM = CSng(60 / (speed_counter * 0.001))
+            speed_RPM = CSng(60 / (speed_counter * DT))
         Else
             speed_RPM = 0
         End If
@@ -546,7 +546,7 @@ Module state_machine
             ' The derivative assumes 1 ms between samples and is sign-inverted. Example: a
             ' position drop of 0.05 between samples gives +50 per second. It is held at 0 for the
             ' first 300 samples while the filters settle.
-            ch_value(CHVEL) = -(tmp - pos_prev) / 0.001
+            ch_value(CHVEL) = -(tmp - pos_prev) / DT
         End If
 
         ch_value(CHPOS_F) = tmp
