@@ -70,7 +70,7 @@ Public Class frmAuto
             version = 0.0
             If OpenPort(p, True) Then
                 lst.Items(i).SubItems.Item(1).Text = "(communicating)"
-                COMM_Output("S")
+                COMM_Output(CMD_STOP)
             Else
                 lst.Items(i).SubItems.Item(1).Text = "(failed)"
                 lst.Items(i).ForeColor = Color.Red

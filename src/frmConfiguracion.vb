@@ -142,7 +142,7 @@ Friend Class frmConfiguracion
 		tc_hazard_level = Val(txtTChazard.Text)
 		' A full-scale count of 1023 maps to the whole sensor length. For example, 100 mm gives
 		' about 0.0978 mm per count.
-		state_machine.ch_scale(0) = sensor_length / 1023
+		state_machine.ch_scale(0) = sensor_length / POT_ADC_RESOLUTION
 		state_machine.filter_size = Val(txtFilter.Text)
 		state_machine.load_cell_delay = Val(txtLoadCellDelay.Text)
 		state_machine.loop_peak_threshold = Val(txtPeakThreshold.Text)
@@ -351,7 +351,7 @@ Friend Class frmConfiguracion
 			UpdateRPMbox(True)
 			' The Max test sends 1023 with command 207, while the Min test sends the entered Min
 			' PWM.
-			SendCommand(207, 1023)
+			SendCommand(CMD_PWM, MAX_PWM)
 			cmdTestMax.Text = msg(147)
 			cmdTestMax.BackColor = Color.Red
 		Else
@@ -365,7 +365,7 @@ Friend Class frmConfiguracion
 	Private Sub cmdTestMin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTestMin.Click
 		If cmdTestMin.Text = msg(146) Then
 			UpdateRPMbox(True)
-			SendCommand(207, Val(txtMinPWM.Text))
+			SendCommand(CMD_PWM, Val(txtMinPWM.Text))
 			cmdTestMin.Text = msg(147)
 			cmdTestMin.BackColor = Color.Red
 			' Only the Min test starts calibration. Timer1 refreshes TDC, Middle and BDC while it
@@ -400,7 +400,7 @@ Friend Class frmConfiguracion
 		txtRPMConf.Visible = estado
 		
 		' "R" is sent when the speed boxes are shown and "S" when they are hidden.
-		Dim respu As String = IIf(estado, "R", "S")
+		Dim respu As String = IIf(estado, CMD_RUN, CMD_STOP)
 		Call commsDLL.COMM_Output(respu)
 	End Sub
 	
@@ -464,6 +464,6 @@ Friend Class frmConfiguracion
 			' Values 0 to 5 are sent unchanged.
 			offset = 256 + offset
 		End If
-		SendCommand(212, offset)
+		SendCommand(CMD_T_OFFSET, offset)
 	End Sub
 End Class

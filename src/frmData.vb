@@ -192,7 +192,7 @@ Friend Class frmData
         cont += 1
         ' Sends "R" every 11 ticks, about 1.1 s at the default interval.
         If cont > 10 Then
-            COMM_Output("R")
+            COMM_Output(CMD_RUN)
             ' Nueva version - Envia los valores de los canales que no van por DMA
             cont = 0
         End If
@@ -305,7 +305,7 @@ Friend Class frmData
         ' and then the scales are recomputed from it.
         loadcell_zero = COMM_Get_CH_Raw(1)
         SaveSetting("ShockAnalyzer21", "channels", "ch01_zero", Str(loadcell_zero))
-        SendCommand(218, loadcell_zero)
+        SendCommand(CMD_LC_ZERO, loadcell_zero)
         SetDataScales()
     End Sub
 
@@ -582,7 +582,7 @@ Friend Class frmData
 
     Private Sub frmData_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Runs on every close request, including the ones Closing cancels to hide the form.
-        SendCommand(207, 0)
+        SendCommand(CMD_PWM, 0)
     End Sub
     Private Sub grdFeatures_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdFeatures.CurrentCellDirtyStateChanged
         If cargando Then Exit Sub
@@ -605,7 +605,7 @@ Friend Class frmData
             max_speed_detected_ms = 0
             max_speed_loops = 0
             min_loops = 0
-            modulo.SendCommand(207, 512)
+            modulo.SendCommand(CMD_PWM, 512)
             cmdCalibrateMax.Text = msg(147)
         Else
             StopMaxSpeedtest()
@@ -703,7 +703,7 @@ Friend Class frmData
             txtCycles.Text() = 0
             btnTempTest.BackColor = Color.Red
             btnTempTest.Text() = "Stop"
-            SendCommand(207, 512)
+            SendCommand(CMD_PWM, 512)
 
         Else  'Apagar velocidad
             StopTests()

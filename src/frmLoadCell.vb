@@ -29,7 +29,7 @@ Public Class frmLoadCell
     Private Sub btnZero_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnZero.Click
         loadcell_zero = load_cell_raw_filtered(load_cell_raw_filtered.GetLength(0) - 1)
         lblZero.Text = loadcell_zero
-        SendCommand(218, loadcell_zero)
+        SendCommand(CMD_LC_ZERO, loadcell_zero)
     End Sub
 
     Private Sub btnCalibrate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCalibrate.Click
@@ -55,14 +55,14 @@ Public Class frmLoadCell
         On Error GoTo 0
         ' The factor is sent as fixed point with 16 fraction bits. For example, 0.001 * 65536 =
         ' 65.536, which CLng rounds to 66.
-        SendCommand(219, CLng(ch_scale(1) * 65536))
+        SendCommand(CMD_LC_SCALE, CLng(ch_scale(1) * 65536))
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         test = False
         StopDataTransfer()
-        SendCommand(218, loadcell_zero)
-        SendCommand(219, CLng(Val(lblFactor.Text) * 65536))
+        SendCommand(CMD_LC_ZERO, loadcell_zero)
+        SendCommand(CMD_LC_SCALE, CLng(Val(lblFactor.Text) * 65536))
         SaveSetting("ShockAnalyzer21", "channels", "ch01_zero", Str(loadcell_zero))
         SaveSetting("ShockAnalyzer21", "channels", "ch01_scale", Str(Val(lblFactor.Text)))
         SaveSetting("ShockAnalyzer21", "channels", "ch01_ref_weight", txtWeight.Text)
@@ -97,13 +97,13 @@ Public Class frmLoadCell
 
     Private Sub lblZero_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles lblZero.Validated
         loadcell_zero = Val(lblZero.Text)
-        SendCommand(218, loadcell_zero)
+        SendCommand(CMD_LC_ZERO, loadcell_zero)
         SetDataScales()
     End Sub
 
     Private Sub lblFactor_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles lblFactor.Validated
         ch_scale(1) = CSng(Val(lblFactor.Text))
-        SendCommand(219, CLng(Val(lblFactor.Text) * 65536))
+        SendCommand(CMD_LC_SCALE, CLng(Val(lblFactor.Text) * 65536))
         SetDataScales()
     End Sub
 

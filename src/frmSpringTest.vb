@@ -32,7 +32,7 @@ Public Class frmSpringTest
         graph.show_X_axis = True
 
 
-        SendCommand(207, min_PWM)
+        SendCommand(CMD_PWM, min_PWM)
 
         Me.tmrSpringTest.Enabled = True
     End Sub

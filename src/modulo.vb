@@ -601,8 +601,8 @@ fin:
         ' Speed in user units is converted back to internal units, then scaled to 0..1023 of
         ' vfd_maxspeed_ms. With 400 and 200 mm/s: 200 / 400 * 1023 = 511.5, which is stored in the
         ' Long as 512.
-        pwm = ToSystemUnits(speed_UU, UT.VEL) / vfd_maxspeed_ms * 1023
-        If pwm > 1023 Then pwm = 1023
+        pwm = ToSystemUnits(speed_UU, UT.VEL) / vfd_maxspeed_ms * MAX_PWM
+        If pwm > MAX_PWM Then pwm = MAX_PWM
         ' Small nonzero outputs are raised to min_PWM. 0 and 1 pass through unchanged, so a stop
         ' request stays a stop. Negative speeds give a negative pwm, which SendCommand clamps to
         ' 0.

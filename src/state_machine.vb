@@ -638,8 +638,7 @@ MsgBoxStyle.Critical, "Port not found")
     End Sub
 
     Public Sub StartDataTransfer()
-        Dim cadena As String = "R"
-        COMM_Output(cadena)
+        COMM_Output(CMD_RUN)
         COMM_Start_Record()
         ' The sample counter restarts only when leaving NODATA, so the 300-sample settling runs
         ' once per transfer.
@@ -650,8 +649,7 @@ MsgBoxStyle.Critical, "Port not found")
     End Sub
 
     Public Sub StopDataTransfer()
-        Dim cadena As String = "S"
-        COMM_Output(cadena)
+        COMM_Output(CMD_STOP)
         COMM_Stop_Record()
         status_record = ST_REC.ST_NODATA
     End Sub
