@@ -262,8 +262,8 @@ Friend Class frmConfiguracion
 			' For n = 3 the keys are "color03" for force and "1color03" for speed. Values are
 			' stored in hex.
 			Dim p As String = "color" & Format(n, "00")
-			SaveSetting("ShockAnalyzer21", "color", p, Hex(colores(n, 0)))
-			SaveSetting("ShockAnalyzer21", "color", "1" & p, Hex(colores(n, 1)))
+			SaveSetting(app_name, "color", p, Hex(colores(n, 0)))
+			SaveSetting(app_name, "color", "1" & p, Hex(colores(n, 1)))
 		Next 
 		
 	End Sub
@@ -428,7 +428,7 @@ Friend Class frmConfiguracion
 		txtBackground.BackColor = dialog1.Color
 		background_color = ColorTranslator.ToOle(dialog1.Color)
 		dialog1 = Nothing
-		SaveSetting("ShockAnalyzer21", "color", "background", Hex(background_color))
+		SaveSetting(app_name, "color", "background", Hex(background_color))
 	End Sub
 	
 	Private Sub txtDotLinesColour_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtDotLinesColour.MouseClick
@@ -440,7 +440,7 @@ Friend Class frmConfiguracion
 		txtDotLinesColour.BackColor = dialog1.Color
 		dotlines_color = ColorTranslator.ToOle(dialog1.Color)
 		dialog1 = Nothing
-		SaveSetting("ShockAnalyzer21", "color", "dotline", Hex(dotlines_color))
+		SaveSetting(app_name, "color", "dotline", Hex(dotlines_color))
 	End Sub
 	
 	Private Sub txtTempColor_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtTempColor.MouseClick
@@ -452,7 +452,7 @@ Friend Class frmConfiguracion
 		txtTempColor.BackColor = dialog1.Color
 		temp_color = ColorTranslator.ToOle(dialog1.Color)
 		dialog1 = Nothing
-		SaveSetting("ShockAnalyzer21", "color", "temperature", Hex(temp_color))
+		SaveSetting(app_name, "color", "temperature", Hex(temp_color))
 	End Sub
 	
 	Private Sub cmbOffset_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbOffset.SelectedIndexChanged

@@ -50,7 +50,7 @@ Friend Class frmData
         test = True
         Me.Left = 0
         Me.tmrRPM.Enabled = True
-        test_seq_str = GetSetting("ShockAnalyzer21", "profiles", "test_seq", "")
+        test_seq_str = GetSetting(app_name, "profiles", "test_seq", "")
         LoadTestSeqToGrid()
         With Me
             .Left = (Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2
@@ -59,7 +59,7 @@ Friend Class frmData
         ' cargando makes SaveFeatures exit early. Otherwise the CheckedChanged event would delete
         ' the saved features section before LoadFeaturesGrid has read it.
         cargando = True
-        chkGenerateFilename.Checked = GetSetting("ShockAnalyzer21", "features", "generate_filename", 1)
+        chkGenerateFilename.Checked = GetSetting(app_name, "features", "generate_filename", 1)
         cargando = False
         LoadProfiles()
         LoadFeaturesGrid()
@@ -85,7 +85,7 @@ Friend Class frmData
 
             ' Keys feature0, feature1, ... are read until the first missing one. Each holds
             ' name|value|filename-flag.
-            feature_str = GetSetting("ShockAnalyzer21", "features", "feature" & k)
+            feature_str = GetSetting(app_name, "features", "feature" & k)
             If feature_str <> "" Then
                 feature_name = parse(feature_str, "|")
                 check = parse(feature_str, "|")
@@ -282,7 +282,7 @@ Friend Class frmData
             new_multi_test = new_multi_test & grd.Item(2, line).Value & ";"
             new_target_speeds = new_target_speeds & Str(Val(grd.Item(0, line).Value)) & ";"
         Next line
-        SaveSetting("ShockAnalyzer21", "profiles", "test_seq", test_seq_str)
+        SaveSetting(app_name, "profiles", "test_seq", test_seq_str)
         LoadTestSeqToArray()
     End Sub
 
@@ -304,7 +304,7 @@ Friend Class frmData
         ' The current raw reading of channel 1 becomes the zero. It is stored, sent to the device,
         ' and then the scales are recomputed from it.
         loadcell_zero = COMM_Get_CH_Raw(1)
-        SaveSetting("ShockAnalyzer21", "channels", "ch01_zero", Str(loadcell_zero))
+        SaveSetting(app_name, "channels", "ch01_zero", Str(loadcell_zero))
         SendCommand(CMD_LC_ZERO, loadcell_zero)
         SetDataScales()
     End Sub
@@ -423,7 +423,7 @@ Friend Class frmData
         If cmbProfiles.Items.Count > 0 And cmbProfiles.SelectedIndex >= 0 Then
             selected = cmbProfiles.SelectedIndex
             ' The selection is persisted so LoadProfiles can restore it.
-            SaveSetting("ShockAnalyzer21", "profiles", "selected", selected)
+            SaveSetting(app_name, "profiles", "selected", selected)
             SaveProfiles()
             cargando = True
             test_seq_str = profiles.Item(selected + 1)
@@ -465,11 +465,11 @@ Friend Class frmData
         Dim num_profiles As Integer
         Dim i As Integer
 
-        num_profiles = GetSetting("ShockAnalyzer21", "profiles", "number", 0)
-        selected = GetSetting("ShockAnalyzer21", "profiles", "selected", 0)
+        num_profiles = GetSetting(app_name, "profiles", "number", 0)
+        selected = GetSetting(app_name, "profiles", "selected", 0)
         cmbProfiles.Items.Clear()
         For i = 0 To num_profiles - 1
-            profile = GetSetting("ShockAnalyzer21", "profiles", "profile_" & i)
+            profile = GetSetting(app_name, "profiles", "profile_" & i)
             cmbProfiles.Items.Add(parse(profile, "|"))
             profiles.Add(profile)
         Next i
@@ -507,17 +507,17 @@ Friend Class frmData
 
         On Error Resume Next
         ' The whole section is deleted and rewritten from the grid, so removed rows do not linger.
-        DeleteSetting("ShockAnalyzer21", "features")
+        DeleteSetting(app_name, "features")
         On Error GoTo 0
         test_comment = ""
-        SaveSetting("ShockAnalyzer21", "features", "generate_filename", chkGenerateFilename.Checked)
+        SaveSetting(app_name, "features", "generate_filename", chkGenerateFilename.Checked)
         For k = 0 To grdFeatures.Rows.Count - 1
             feature_name = grdFeatures.Rows(k).Cells(0).Value
             feature_desc = grdFeatures.Rows(k).Cells(1).Value
             cmd = IIf(grdFeatures.Rows(k).Cells(2).Value, 1, 0)
             If feature_name <> "" Then
                 ' Keys stay consecutive, as LoadFeaturesGrid stops at the first missing one.
-                SaveSetting("ShockAnalyzer21", "features", "feature" & saved, feature_name & "|" & feature_desc & "|" & cmd)
+                SaveSetting(app_name, "features", "feature" & saved, feature_name & "|" & feature_desc & "|" & cmd)
                 saved += 1
                 test_comment = test_comment & feature_name & ": " & feature_desc & vbCrLf
                 If cmd Then
@@ -543,9 +543,9 @@ Friend Class frmData
 
         Dim i As Integer
 
-        SaveSetting("ShockAnalyzer21", "profiles", "number", cmbProfiles.Items.Count)
+        SaveSetting(app_name, "profiles", "number", cmbProfiles.Items.Count)
         For i = 0 To cmbProfiles.Items.Count - 1
-            SaveSetting("ShockAnalyzer21", "profiles", "profile_" & i,
+            SaveSetting(app_name, "profiles", "profile_" & i,
                         CStr(cmbProfiles.Items(i)) & "|" & profiles.Item(i + 1))
         Next i
 
@@ -553,7 +553,7 @@ Friend Class frmData
         ' After the loop, i equals the item count, so this deletes the one key just past the end,
         ' left over when the list was one longer. For example, removing one of three profiles
         ' deletes profile_2. The error is ignored when that key does not exist.
-        DeleteSetting("ShockAnalyzer21", "profiles", "profile_" & i)
+        DeleteSetting(app_name, "profiles", "profile_" & i)
         On Error GoTo 0
 
     End Sub

@@ -5,9 +5,9 @@ Public Class frmLoadCell
     Private Sub frmLoadCell_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ChangeLanguage(Me) 'set texts by language.
         test = True
-        lblZero.Text = Val(GetSetting("ShockAnalyzer21", "channels", "ch01_zero", "32600"))
-        lblFactor.Text = GetSetting("ShockAnalyzer21", "channels", "ch01_scale", "1")
-        txtWeight.Text = Val(GetSetting("ShockAnalyzer21", "channels", "ch01_ref_weight", "10"))
+        lblZero.Text = Val(GetSetting(app_name, "channels", "ch01_zero", "32600"))
+        lblFactor.Text = GetSetting(app_name, "channels", "ch01_scale", "1")
+        txtWeight.Text = Val(GetSetting(app_name, "channels", "ch01_ref_weight", "10"))
 
         ' A first stage of 0 means the filter has never run, so every stage is seeded with the
         ' zero point to keep the display from climbing up from 0.
@@ -63,9 +63,9 @@ Public Class frmLoadCell
         StopDataTransfer()
         SendCommand(CMD_LC_ZERO, loadcell_zero)
         SendCommand(CMD_LC_SCALE, CLng(Val(lblFactor.Text) * 65536))
-        SaveSetting("ShockAnalyzer21", "channels", "ch01_zero", Str(loadcell_zero))
-        SaveSetting("ShockAnalyzer21", "channels", "ch01_scale", Str(Val(lblFactor.Text)))
-        SaveSetting("ShockAnalyzer21", "channels", "ch01_ref_weight", txtWeight.Text)
+        SaveSetting(app_name, "channels", "ch01_zero", Str(loadcell_zero))
+        SaveSetting(app_name, "channels", "ch01_scale", Str(Val(lblFactor.Text)))
+        SaveSetting(app_name, "channels", "ch01_ref_weight", txtWeight.Text)
         Me.Close()
     End Sub
 

@@ -24,7 +24,7 @@ Public Class frmLogin
                 Case 0
                     user = 0
                 Case 1
-                    If PasswordMatches(txtPassword.Text, GetSetting("ShockAnalyzer21", "admin", "engineer")) Then   'Password correct
+                    If PasswordMatches(txtPassword.Text, GetSetting(app_name, "admin", "engineer")) Then   'Password correct
                         MessageBox.Show(msg(182), msg(181), MessageBoxButtons.OK)
                         user = 1
                     Else
@@ -33,7 +33,7 @@ Public Class frmLogin
 
                     End If
                 Case 2
-                    If PasswordMatches(txtPassword.Text, GetSetting("ShockAnalyzer21", "admin", "administrator")) Then
+                    If PasswordMatches(txtPassword.Text, GetSetting(app_name, "admin", "administrator")) Then
                         MessageBox.Show(msg(183), msg(181), MessageBoxButtons.OK)
                         user = 2
                     Else
@@ -48,7 +48,7 @@ Public Class frmLogin
         'Everything fine
         '*************************************************
 
-        SaveSetting("ShockAnalyzer21", "admin", "last_selected", Str(cmbUserLevel.SelectedIndex))
+        SaveSetting(app_name, "admin", "last_selected", Str(cmbUserLevel.SelectedIndex))
 
         If pass_ok Then
             Me.Close()
@@ -63,7 +63,7 @@ Public Class frmLogin
     Private Sub frmLogin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ChangeLanguage(Me)
         cmbUserLevel.Items.AddRange(New Object() {msg(176), msg(177), msg(178)})
-        cmbUserLevel.SelectedIndex = CInt(Val(GetSetting("ShockAnalyzer21", "admin", "last_selected", "0")))
+        cmbUserLevel.SelectedIndex = CInt(Val(GetSetting(app_name, "admin", "last_selected", "0")))
 
         If passEnabled Then
             lblUserLogged.Text = msg(190) & " " & user_s(user)
@@ -100,9 +100,9 @@ Public Class frmLogin
             user_reply = MessageBox.Show(msg(185), msg(174), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If user_reply = Windows.Forms.DialogResult.Yes Then
                 MessageBox.Show(System.Text.RegularExpressions.Regex.Unescape(msg(187)), msg(186), MessageBoxButtons.OK, MessageBoxIcon.Information)
-                SaveSetting("ShockAnalyzer21", "admin", "password_enabled", "1")
-                SaveSetting("ShockAnalyzer21", "admin", "engineer", HashPassword("engineer"))
-                SaveSetting("ShockAnalyzer21", "admin", "administrator", HashPassword("administrator"))
+                SaveSetting(app_name, "admin", "password_enabled", "1")
+                SaveSetting(app_name, "admin", "engineer", HashPassword("engineer"))
+                SaveSetting(app_name, "admin", "administrator", HashPassword("administrator"))
                 passEnabled = True
 
                 cmbUserLevel.Enabled = True

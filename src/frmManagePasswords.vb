@@ -19,7 +19,7 @@ Public Class frmManagePasswords
         mbr = MessageBox.Show(msg(192), msg(184), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If mbr = DialogResult.Yes Then
             MessageBox.Show(Regex.Unescape(msg(194)), msg(193), MessageBoxButtons.OK, MessageBoxIcon.Information)
-            SaveSetting("ShockAnalyzer21", "admin", "password_enabled", "0")
+            SaveSetting(app_name, "admin", "password_enabled", "0")
             passEnabled = False
             Me.Close()
         End If
@@ -30,10 +30,10 @@ Public Class frmManagePasswords
         Dim success As Boolean = True
         Select Case user
             Case 1
-                sp = GetSetting("ShockAnalyzer21", "admin", "engineer", "")
+                sp = GetSetting(app_name, "admin", "engineer", "")
                 If PasswordMatches(txtOldPass.Text, sp) Then
                     If Me.txtNewPass.Text = Me.txtNewPass2.Text Then
-                        SaveSetting("ShockAnalyzer21", "admin", "engineer", HashPassword(Me.txtNewPass.Text))
+                        SaveSetting(app_name, "admin", "engineer", HashPassword(Me.txtNewPass.Text))
                         MessageBox.Show(msg(195), msg(191), MessageBoxButtons.OK)
                     Else
                         MessageBox.Show(msg(197), msg(179), MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -44,10 +44,10 @@ Public Class frmManagePasswords
                     success = False
                 End If
             Case 2
-                sp = GetSetting("ShockAnalyzer21", "admin", "administrator", "")
+                sp = GetSetting(app_name, "admin", "administrator", "")
                 If PasswordMatches(txtOldPass.Text, sp) Then
                     If Me.txtNewPass.Text = Me.txtNewPass2.Text Then
-                        SaveSetting("ShockAnalyzer21", "admin", "administrator", HashPassword(Me.txtNewPass.Text))
+                        SaveSetting(app_name, "admin", "administrator", HashPassword(Me.txtNewPass.Text))
                         MessageBox.Show(msg(195), msg(191), MessageBoxButtons.OK)
                     Else
                         MessageBox.Show(msg(197), msg(179), MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -91,9 +91,9 @@ Public Class frmSpringTest
         spring_test_date = Date.Now
         ' Str always writes a period as the decimal point, so the saved text does not depend on
         ' the regional settings.
-        SaveSetting("ShockAnalyzer21", "main", "spring_offset", Str(latest_spring_offset))
-        SaveSetting("ShockAnalyzer21", "main", "spring_slope", Str(latest_spring_slope))
-        SaveSetting("ShockAnalyzer21", "main", "spring_test_date", spring_test_date.ToString())
+        SaveSetting(app_name, "main", "spring_offset", Str(latest_spring_offset))
+        SaveSetting(app_name, "main", "spring_slope", Str(latest_spring_slope))
+        SaveSetting(app_name, "main", "spring_test_date", spring_test_date.ToString())
         Me.Refresh()
     End Sub
 

@@ -550,7 +550,7 @@ fin:
 
     Public Sub SaveWindow(ByVal f As Form)
         ' Only a visible form is saved, so a hidden one keeps its last stored position.
-        If f.Visible Then SaveSetting(modulo.app_name, f.Name, "window", f.Left & "," & f.Top & "," & f.Width & "," & f.Height & "," & f.WindowState)
+        If f.Visible Then SaveSetting(app_name, f.Name, "window", f.Left & "," & f.Top & "," & f.Width & "," & f.Height & "," & f.WindowState)
     End Sub
 
 

@@ -447,9 +447,9 @@ Module state_machine
 
     Public Sub StopCalibration()
         calibrating_machine = False
-        SaveSetting("ShockAnalyzer21", "dyno", "pos_pos_max", Str(pot_pos_max))
-        SaveSetting("ShockAnalyzer21", "dyno", "pos_pos_min", Str(pot_pos_min))
-        SaveSetting("ShockAnalyzer21", "dyno", "pos_pos_mid", Str(pot_pos_mid))
+        SaveSetting(app_name, "dyno", "pos_pos_max", Str(pot_pos_max))
+        SaveSetting(app_name, "dyno", "pos_pos_min", Str(pot_pos_min))
+        SaveSetting(app_name, "dyno", "pos_pos_mid", Str(pot_pos_mid))
     End Sub
 
     Private Sub DetectPeaks()
