@@ -17,9 +17,9 @@ Public Class CTest
     Public channels(,) As Single        ' original signals from test file
     ' a) speed and load cell are filtered first
     ' b) speed and displacement are interpolated
-    Public st_positions(25) As Integer    ' laps marks at original file
-    Public st_laps(25, MAX_LAPS) As Integer   ' updated laps
-    Public st_turns(25) As Integer        ' Number of laps of every subtest
+    Public st_positions(MAX_SUBTESTS) As Integer    ' laps marks at original file
+    Public st_laps(MAX_SUBTESTS, MAX_LAPS) As Integer   ' updated laps
+    Public st_turns(MAX_SUBTESTS) As Integer        ' Number of laps of every subtest
     Public file_version As String       ' classic or updated
     Public number_of_channels As Integer 'Classic Mode, only 3 channels -> old files
     Public number_of_subtests As Integer
@@ -38,10 +38,10 @@ Public Class CTest
     '-------------------------------------------
     '           Averaged test vectors
     '-------------------------------------------
-    Public mPos(25, MAX_INTERP) As Single
-    Public mSpeed(25, MAX_INTERP) As Single
-    Public mForce(25, MAX_INTERP) As Single
-    Public vueltas_pos(25, MAX_INTERP) As Integer
+    Public mPos(MAX_SUBTESTS, MAX_INTERP) As Single
+    Public mSpeed(MAX_SUBTESTS, MAX_INTERP) As Single
+    Public mForce(MAX_SUBTESTS, MAX_INTERP) As Single
+    Public vueltas_pos(MAX_SUBTESTS, MAX_INTERP) As Integer
     Public tmp_pos(,) As Single          ' used for storing temporal values at st files
     Public last_pos As Integer           ' position of next sample
     Public old_discard_startoftest_if_bad_position As Boolean
@@ -115,11 +115,11 @@ Public Class CTest
     Public curr_subtest As Integer
 
     ' Peak force and velocity values
-    Public pfv_speed_max(25) As Single
-    Public pfv_speed_min(25) As Single
-    Public pfv_force_max(25) As Single
-    Public pfv_force_min(25) As Single
-    Public pfv_temp(25) As Object
+    Public pfv_speed_max(MAX_SUBTESTS) As Single
+    Public pfv_speed_min(MAX_SUBTESTS) As Single
+    Public pfv_force_max(MAX_SUBTESTS) As Single
+    Public pfv_force_min(MAX_SUBTESTS) As Single
+    Public pfv_temp(MAX_SUBTESTS) As Object
     Protected draw As Boolean
 
 #Region "Test Structure"
@@ -135,7 +135,7 @@ Public Class CTest
 
         If filename <> "" Then AddTest(filename)
         ' temporary solution. Some variables takes and array of values (peak force CW and CCW, max speed) and this is normally saved as string
-        For i As Short = 0 To 25
+        For i As Short = 0 To MAX_SUBTESTS
             pfv_force_max(i) = 0
             pfv_force_min(i) = 0
         Next
@@ -177,7 +177,7 @@ Public Class CTest
     Protected Sub ProcessSTturns(s1 As String)
         Dim pos As Short = 0
         ' Reads at most 25 subtest lap counts.
-        While s1 <> "" And pos < 25
+        While s1 <> "" And pos < MAX_SUBTESTS
             st_turns(pos) = CInt(Val(parse(s1, ";")))
             pos += 1
         End While
@@ -236,13 +236,13 @@ Public Class CTest
     ''' </summary>
     Public Function GetHeaderBlock() As String
         ' With no channel count set, six channels are saved and declared.
-        If number_of_channels = 0 Then number_of_channels = 6
+        If number_of_channels = 0 Then number_of_channels = CH_COUNT_ARRAY
 
         Dim r As DataGridViewRow = frmMain.grd.Rows(Doc.current_test)
         Dim s As String
 
-        s = "ShockAnalyzer V14-MAY-2018" & vbCrLf
-        s &= "version=" & "2.1.5" & vbCrLf
+        s = "ShockAnalyzer V" & fecha_software & vbCrLf
+        s &= "version=" & version_software & vbCrLf
 
         s &= "file_version=" & file_version & vbCrLf
         s = s & "name=" & r.Cells("name").Value & vbCrLf
@@ -302,7 +302,7 @@ Public Class CTest
 
         Dim r As DataGridViewRow = frmMain.grd.Rows(frmMain.grd.Rows.Count - 1)
 
-        ReDim channels(maxLengthTime * SAMPLES_PER_SECOND, 6)
+        ReDim channels(maxLengthTime * SAMPLES_PER_SECOND, CH_COUNT_ARRAY)
         frmMain.cargando = True
         r.Cells("view").Value = True
         r.Cells("name").Value = nombre
@@ -311,7 +311,7 @@ Public Class CTest
         r.Cells("date").Value = Now
         r.Cells("comments").Value = test_comment
         r.Cells("sensor_length").Value = Str(test_sensor_length)
-        r.Cells("channels").Value = CShort(3)
+        r.Cells("channels").Value = CH_COUNT_FILE
         r.Cells("multi").Value = new_multi_test
         target_speeds = new_target_speeds
         r.Cells("target_speeds").Value = new_target_speeds
@@ -431,7 +431,7 @@ Public Class CTest
 
             If cadena_temp <> "" Then cadena_temp &= "; "
             ' When maxtemp is over 1000, every subtest shows "-".
-            If maxtemp > 1000 Then
+            If maxtemp > MAX_TC_VAL Then
                 cadena_temp &= "-"
             Else
                 cadena_temp &= myFormat(ToUserUnits(pfv_temp(subtest), UT.TEMP), 1)
@@ -789,7 +789,7 @@ Public Class CTest
         For subtestc = 0 To number_of_subtests - 1
             s = s & "Average_ST=" + Str(subtestc) & " : "
             Dim i As Short
-            For i = 0 To 120 - 1
+            For i = 0 To MAX_INTERP - 1
                 GetAveragedData(subtestc, i, posf, speed, force)
                 s = s & "(" & Str(posf) & ";" & Str(speed) & ";" & Str(force) & "); "
             Next i
@@ -902,7 +902,7 @@ no_tant_fum_fum:
             GetTest()
 
             channel_num = 0
-            For j = 0 To 2
+            For j = 0 To CH_COUNT_FILE - 1
                 test_length = row.Cells("length").Value
                 For i = 0 To test_length - 1
                     FilePut(1, at.channels(i, channel_num))
@@ -1374,7 +1374,7 @@ no_tant_fum_fum:
         ' the ST_REC values. counter and pos_rel advance only when a sample is stored.
         If state_machine.status_record >= state_machine.ST_REC.ST_TEST_START Then
             ' store raw values for all channels
-            For j As Short = 0 To 5
+            For j As Short = 0 To CH_COUNT_ARRAY - 1
                 channels(counter, j) = state_machine.ch_value(j)
             Next j
 
@@ -1481,7 +1481,7 @@ no_tant_fum_fum:
                 channels(j, CHPOS_F) = channels(j, CHPOS_F) - temp
             Next j
             For curr_subtest = 0 To number_of_subtests - 1
-                For senyal = 0 To 119
+                For senyal = 0 To MAX_INTERP - 1
                     t_tmp = at.vueltas_pos(curr_subtest, senyal)
                     mPos(curr_subtest, senyal) = mPos(curr_subtest, senyal) - temp * t_tmp
                 Next senyal
@@ -1553,7 +1553,7 @@ no_tant_fum_fum:
         counter = 1
         byte_ = 0
 
-        number_of_channels = 3     ' for version 1.4 files (not updated)
+        number_of_channels = CH_COUNT_FILE     ' for version 1.4 files (not updated)
         ' These defaults apply to files without chcount or file_version lines. The version
         ' stays "2.0" until a file_version line is read, so ProcessPeaksFile skips any peak
         ' lists that come before that line.
@@ -1616,7 +1616,7 @@ no_tant_fum_fum:
                         test_center = Val(fill_value)
                     Case "subtests"
                         number_of_subtests = CInt(Val(fill_value))
-                        If number_of_subtests > 25 Then number_of_subtests = 25
+                        If number_of_subtests > MAX_SUBTESTS Then number_of_subtests = MAX_SUBTESTS
                         ' A subtests line marks the file as already analyzed. Filtering and
                         ' old_AnalyzeTest are then skipped, and the stored filtered channels
                         ' and averages are used.
@@ -1637,7 +1637,7 @@ no_tant_fum_fum:
         End While
 
         ' Has one row more than test_length. Rows the file does not reach stay zero.
-        ReDim channels((test_length), 6)
+        ReDim channels((test_length), CH_COUNT_ARRAY)
         For pa As Short = 0 To number_of_channels - 1
             pos_rel = 0
             For counter = 0 To test_length - 1
@@ -1704,7 +1704,7 @@ no_tant_fum_fum:
         multi_test_turns = CStr(r.Cells("multi").Value)
         target_speeds = r.Cells("target_speeds").Value
 
-        number_of_channels = 6
+        number_of_channels = CH_COUNT_ARRAY
         test_init = 20
         '-------------------------------------------------
         'Initializations for StartTestProcess

@@ -393,8 +393,8 @@ Module view
 
         If n4 < MIN_FORCE Then n4 = MIN_FORCE
         If n4 > MAX_FORCE Then n4 = MAX_FORCE
-        If n5 < 20 Then n5 = MIN_FORCE
-        If n5 > 10000 Then n5 = MAX_FORCE
+        If n5 < MIN_FORCE Then n5 = MIN_FORCE
+        If n5 > MAX_FORCE Then n5 = MAX_FORCE
         n6 = (ay * 2) - 30
         n2 = n4 + n5 : n4 = IIf(invert_cell, n4, n5)
         scale_cell = n6 / n2
@@ -605,10 +605,10 @@ Module view
 
         ' The loop runs to 120 and maps it back to bin 0, so the last segment closes the loop onto
         ' its first bin. Bins with no turns are skipped and do not advance pos_rel.
-        For curr_pos = 0 To 120
+        For curr_pos = 0 To CTest.MAX_INTERP
             Dim nada As Integer
             nada = curr_pos
-            If nada > 119 Then nada = 0
+            If nada > CTest.MAX_INTERP - 1 Then nada = 0
             at.GetAveragedData(curr_subtest, nada, data.posf, data.speed, data.force)
 
             If at.vueltas_pos(curr_subtest, nada) > 0 Then
@@ -701,7 +701,7 @@ Module view
         Dim data As state_machine.SAMPLE
 
         ' Subtest boundaries come from st_positions, and only the first 25 entries are checked.
-        If curr_subtest < 25 And counter > at.st_positions(curr_subtest) - 1 Then
+        If curr_subtest < MAX_SUBTESTS And counter > at.st_positions(curr_subtest) - 1 Then
             If Not do_not_hide_ends Then
                 draw = False
                 resetDibuja = True
@@ -942,7 +942,7 @@ Module view
             y3 = .graph.Top + oy - (vel * scale_pos)
             If y3 < (.graph.Top + .graph.Height) Then
                 .picLineV.SetBounds(x, .graph.Top, 2, .graph.Height)
-                .picLineH.SetBounds(x - 9, y3, MIN_FORCE, 2)
+                .picLineH.SetBounds(x - 9, y3, 20, 2)
                 .picLineV.Visible = True
                 .picLineH.Visible = True
                 .txtLabel.SetBounds(x + 30, y3, 90, 60)
@@ -956,7 +956,7 @@ Module view
 
             y3 = .graph.Top + GetY_force(force)
             If y3 < .graph.Top + .graph.Height Then
-                .picLineH2.SetBounds(x - 9, y3, MIN_FORCE, 2)
+                .picLineH2.SetBounds(x - 9, y3, 20, 2)
                 .picLineH2.Visible = True
             Else
                 .picLineH2.Visible = False

@@ -130,7 +130,7 @@ Friend Class frmData
             .Columns(1).HeaderText = msg(115)
             .Columns(2).HeaderText = msg(116)
             .Rows.Clear()
-            For i = 0 To 25
+            For i = 0 To MAX_SUBTESTS
                 ' A negative speed marks the end of the stored sequence, with at most 26 entries.
                 If test_seq_(i).speed < 0 Then Exit For
                 .Rows.Add()

@@ -90,7 +90,7 @@ Public Class frmLoadCell
 
     Private Sub frmLoadCell_KeyDown(ByVal eventSender As Object, ByVal eventArgs As KeyEventArgs) Handles Me.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode, Shift As Short = eventArgs.KeyData \ &H10000
-        If KeyCode = 27 Then 'Esc
+        If KeyCode = Keys.Escape Then
             Me.Close()
         End If
     End Sub

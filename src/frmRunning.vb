@@ -140,7 +140,7 @@ Public Class frmRunning
         lst.Columns.Item(2).Text = msg(116) 'Record
 
         ' At most 26 steps (0 to 25) are listed; a negative speed marks the end of the sequence.
-        For i As Short = 0 To 25
+        For i As Short = 0 To MAX_SUBTESTS
 
             If test_seq_(i).speed < 0 Then Exit For
             lst.Items.Add(test_seq_(i).speed)

@@ -23,7 +23,7 @@ Public Class frmSpringTest
 
         ' Upper bounds are inclusive, so this gives max_test_length+1 rows of 7 channels.
         ' Regresion reads column 3 as x and column 4 as y.
-        ReDim at.channels(at.max_test_length, 6)
+        ReDim at.channels(at.max_test_length, CH_COUNT_ARRAY)
         status_record = ST_REC.ST_SPRING_TEST
         Me.lblForceUnits.Text = str_force
         Me.lblUnitsSlope.Text = str_force & "/" & str_pos

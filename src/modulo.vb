@@ -206,7 +206,7 @@ Module modulo
     Public Function CalcStep(ByRef numero) As Single
         ' The tests run from the largest threshold to the smallest, and each later match
         ' overwrites s. The smallest threshold at or above numero therefore wins, so keep that
-        ' order when adding steps. 180 gives 20, 1000 gives VFD_MIN_SPEED (100), above 40000 gives
+        ' order when adding steps. 180 gives 20, 1000 gives 100, above 40000 gives
         ' 5000, and zero or negative gives 0.001.
         Dim s As Single
         s = 5000
@@ -215,7 +215,7 @@ Module modulo
         If numero <= 10000 Then s = 1000
         If numero <= 5000 Then s = 500
         If numero <= 2000 Then s = 250
-        If numero <= 1200 Then s = VFD_MIN_SPEED
+        If numero <= 1200 Then s = 100
         If numero <= 500 Then s = 50
         If numero <= 220 Then s = 20
         If numero <= 150 Then s = 15
@@ -457,9 +457,9 @@ fin:
     ''' </summary>
     Public Const MAX_VAL As Integer = 40000 * 0.25
     Public Const MAX_FILTER As Integer = 20
-    Private Const MIN_FORCE_PK As Single = 2.0
+    Public Const MIN_FORCE_PK As Single = 2.0
 
-    Private Const MIN_SPEED_PK As Single = 0.01
+    Public Const MIN_SPEED_PK As Single = 0.01
     Private Const MAX_PCT As Double = 0.05
     Public Const VFD_MIN_SPEED As Single = 100.0
     Public Const INI_THRESHOLD As Integer = 5
@@ -729,7 +729,7 @@ fin:
             temp = ExtComms.COMM_Get_CH_Value(COMMS_ENUM.COMM_IR0, 0)
         End If
         ' Readings of 1000 or more show "---".
-        If temp < 1000 Then
+        If temp < MAX_TC_VAL Then
             ' The 0.5 is added before conversion, so Int turns 24.6 ºC into 25. In ºF the added
             ' half degree becomes 0.9 ºF. Int floors, so negative values round down.
             GetTempStr = Int(ToUserUnits(temp + 0.5, UT.TEMP))

@@ -245,7 +245,7 @@ Module state_machine
         speed_counter = speed_counter + 1
 
         ' After 10000 samples without a lap, RPM is reported as 0 rather than as a stale value.
-        If speed_counter > MAX_VALUE Then
+        If speed_counter > RPM_TIMEOUT Then
             speed_counter = 0
             speed_RPM = 0
         End If
@@ -385,7 +385,7 @@ Module state_machine
         ' cont_samples is incremented in ApplyFilters after this call, so 299 is the 300th read
         ' after StartDataTransfer. The FIFO is seeded with that sample so the average starts there
         ' and does not ramp up from 0.
-        If cont_samples = 299 Then
+        If cont_samples = MIN_SAMPLES - 1 Then
             For temp_ptr = 0 To MAX_FIFO 'Initialize FIFO to the first TC sample
                 fifo(temp_ptr) = newValue
             Next
@@ -466,19 +466,19 @@ Module state_machine
         ' restarted. Forces of 2.0 or less and speeds of 0.01 or less are stored as 0.
         If max_peak_force < max_force Then
             peak_detected = True
-            max_peak_force = IIf(max_force > 2.0F, max_force, 0)
+            max_peak_force = IIf(max_force > MIN_FORCE_PK, max_force, 0)
             max_force = 0
         End If
 
         If min_peak_force < min_force Then
             peak_detected = True
-            min_peak_force = IIf(min_force > 2.0F, min_force, 0)
+            min_peak_force = IIf(min_force > MIN_FORCE_PK, min_force, 0)
             min_force = 0
         End If
 
         If max_speed > max_peak_speed Then
             peak_detected = True
-            max_peak_speed = IIf(max_speed > 0.01, max_speed, 0)
+            max_peak_speed = IIf(max_speed > MIN_SPEED_PK, max_speed, 0)
             max_speed = 0
         End If
 
@@ -539,7 +539,7 @@ Module state_machine
 
         tmp = pos_f - pot_pos_mid
 
-        If cont_samples < 300 Then
+        If cont_samples < MIN_SAMPLES Then
             ch_value(CHVEL) = 0
             cont_samples = cont_samples + 1
         Else
@@ -557,7 +557,7 @@ Module state_machine
 
         ' During the first 300 samples the temperature settles with a fixed weight of 10. After
         ' that view.tc_filter is used. Example: with 99, each new reading contributes 1/100.
-        If cont_samples < 300 Then
+        If cont_samples < MIN_SAMPLES Then
             filter = (temp_f + filter * 10) / 11
         Else
             filter = (temp_f + filter * view.tc_filter) / (view.tc_filter + 1)
@@ -710,7 +710,7 @@ MsgBoxStyle.Critical, "Port not found")
         Dim actual_TC As Single = ch_value(CHTMP)
         ' Readings above 1000 are treated as invalid. No cold, warning or hazard action is taken
         ' and the colour is gray.
-        If actual_TC > 1000 Then
+        If actual_TC > MAX_TC_VAL Then
             cold_TC = False
             Exit Sub
         End If
@@ -740,7 +740,7 @@ MsgBoxStyle.Critical, "Port not found")
 
     Public Function GetTempColor() As Color
         Dim actual_TC As Single = ch_value(CHTMP)
-        If actual_TC > 1000 Then
+        If actual_TC > MAX_TC_VAL Then
             Return Color.Gray
         End If
 
