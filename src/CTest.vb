@@ -637,17 +637,17 @@ Public Class CTest
         Dim linea As String
         Dim m As DataGridViewRow
         Dim channel_num As Integer
-        Dim out_1 As String
+        Dim nombre As String
 
         Dim leido As String = ""
         Dim param As String = ""
         Dim dir As String = ""
-        out_1 = filename
+        nombre = filename
         Do
             pb = InStr(pb + 1, filename, "\")
             If pb > 0 Then
                 dir = Left(filename, pb - 1)
-                out_1 = Mid(filename, pb + 1)
+                nombre = Mid(filename, pb + 1)
             End If
         Loop While pb <> 0
         If dir <> "" Then ChangeDir(dir)
@@ -658,8 +658,8 @@ Public Class CTest
         Dim myFile = New System.IO.StreamReader(filename)
 
         Dim s0 As String
-        If LCase(Right(out_1, 4)) = ".csv" Then out_1 = Left(out_1, Len(out_1) - 4)
-        m = AddTest(UCase(out_1))
+        If LCase(Right(nombre, 4)) = ".csv" Then nombre = Left(nombre, Len(nombre) - 4)
+        m = AddTest(UCase(nombre))
         frmMain.cargando = True
 
         at.pos_rel = 0
@@ -823,7 +823,7 @@ Public Class CTest
                 If MsgBox(msg(65), MsgBoxStyle.Information Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
 
                 ' Only a failure to clear the read-only flag jumps to the error message.
-                On Error GoTo no_tant_fum_fum
+                On Error GoTo cannot_overwrite
 
                 SetAttr(carpeta & nombre_antiguo & ".shkx", atrib And Not FileAttribute.ReadOnly)
                 On Error GoTo 0
@@ -858,7 +858,7 @@ Public Class CTest
         FileClose(1)
 
         Exit Sub
-no_tant_fum_fum:
+cannot_overwrite:
         MsgBox(msg(66), MsgBoxStyle.Exclamation)
     End Sub
 
@@ -881,7 +881,7 @@ no_tant_fum_fum:
                 'file is read only
                 If MsgBox(msg(65), MsgBoxStyle.Information Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
 
-                On Error GoTo no_tant_fum_fum
+                On Error GoTo cannot_overwrite
 
 
                 SetAttr(carpeta & nombre_antiguo & "_MULTI.shkx", atrib And Not FileAttribute.ReadOnly)
@@ -914,7 +914,7 @@ no_tant_fum_fum:
         FileClose(1)
 
         Exit Sub
-no_tant_fum_fum:
+cannot_overwrite:
         MsgBox(msg(66), MsgBoxStyle.Exclamation)
     End Sub
 
@@ -923,7 +923,7 @@ no_tant_fum_fum:
     '|
     Public Sub ExportSpeed(fichero As String)
         Dim speeds() As Single, fuerzas() As Single
-        Dim old_mode__ As Integer = modo
+        Dim old_mode As Integer = modo
         Dim old_Average As Boolean = Average
         Dim old_stretch As Boolean = stretch
         modo = mode.FV
@@ -951,7 +951,7 @@ no_tant_fum_fum:
             End If
         Next f
 
-        modo = old_mode__
+        modo = old_mode
         Average = old_Average
         stretch = old_stretch
         Dim tr As Short
@@ -1521,7 +1521,7 @@ no_tant_fum_fum:
         Dim fill_temp As String = ""
         Dim fill_value As String = ""
         Dim m As DataGridViewRow
-        Dim fitxer_buit As String
+        Dim nombre As String
         Dim dir As String
         '*******   READ AND ASSIGN VALUES
         'This region contains the code used to read and analyse all the text information contained in general file
@@ -1529,22 +1529,22 @@ no_tant_fum_fum:
         dir = ""
         last_pos = 0
 
-        fitxer_buit = filename
+        nombre = filename
         Do
             pb = InStr(pb + 1, filename, "\")
             If pb > 0 Then
                 dir = Left(filename, pb - 1)
-                fitxer_buit = Mid(filename, pb + 1)
+                nombre = Mid(filename, pb + 1)
             End If
         Loop While pb <> 0
         If dir <> "" And enable_change_dir Then ChangeDir(dir)
         ' "Extract substrings DIR NAME"
         If LCase(Right(filename, 5)) <> ".shkx" Then Exit Sub
         FileOpen(1, filename, OpenMode.Binary)
-        If LCase(Right(fitxer_buit, 5)) = ".shkx" Then fitxer_buit = Left(fitxer_buit, Len(fitxer_buit) - 5)
+        If LCase(Right(nombre, 5)) = ".shkx" Then nombre = Left(nombre, Len(nombre) - 5)
         m = frmMain.grd.Rows(current_test)
 
-        m.Cells("name").Value = fitxer_buit
+        m.Cells("name").Value = nombre
         frmMain.cargando = True
 
 

@@ -52,7 +52,7 @@ Module view
         CheckBitmap = True
     End Function
 
-    Public Sub DrawAll(ByRef im As Image, Optional ByVal solo_ensayo_numero_ As Integer = -1)
+    Public Sub DrawAll(ByRef im As Image, Optional ByVal solo_ensayo_numero As Integer = -1)
         Dim fnt As Font
         Dim gr As Graphics
         Dim t1 As Single
@@ -121,7 +121,7 @@ Module view
         DrawScales(gr, im, fnt)
         DrawTempChannel(im2)
 
-        DrawGraphs(im, gr, solo_ensayo_numero_)
+        DrawGraphs(im, gr, solo_ensayo_numero)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -443,15 +443,15 @@ Module view
         AverageLoops = frmMain.chkAverageLoops.Checked = True And (modo = mode.FV Or modo = mode.FVP)
 
     End Function
-    Public Sub DrawGraphs(ByVal im As Image, ByVal gr As Graphics, Optional ByVal solo_ensayo_numero_ As Integer = -1)
+    Public Sub DrawGraphs(ByVal im As Image, ByVal gr As Graphics, Optional ByVal solo_ensayo_numero As Integer = -1)
         Dim xx As Double = Microsoft.VisualBasic.DateAndTime.Timer
 
         InitAllTests()
         total_tests = frmMain.grd.RowCount
         If total_tests = 0 Then HideCursor()
 
-        If solo_ensayo_numero_ >= 0 Then
-            current_test = solo_ensayo_numero_
+        If solo_ensayo_numero >= 0 Then
+            current_test = solo_ensayo_numero
         Else
             current_test = 0
         End If
@@ -479,7 +479,7 @@ Module view
         turn_changed = False
 
         ' A single requested test is drawn even when its "view" box is unticked.
-        If solo_ensayo_numero_ >= 0 Then
+        If solo_ensayo_numero >= 0 Then
             at = cTests.Item(current_test + 1)
             DrawTest(im, gr, at)
         Else
@@ -606,12 +606,12 @@ Module view
         ' The loop runs to 120 and maps it back to bin 0, so the last segment closes the loop onto
         ' its first bin. Bins with no turns are skipped and do not advance pos_rel.
         For curr_pos = 0 To CTest.MAX_INTERP
-            Dim nada As Integer
-            nada = curr_pos
-            If nada > CTest.MAX_INTERP - 1 Then nada = 0
-            at.GetAveragedData(curr_subtest, nada, data.posf, data.speed, data.force)
+            Dim bin As Integer
+            bin = curr_pos
+            If bin > CTest.MAX_INTERP - 1 Then bin = 0
+            at.GetAveragedData(curr_subtest, bin, data.posf, data.speed, data.force)
 
-            If at.vueltas_pos(curr_subtest, nada) > 0 Then
+            If at.vueltas_pos(curr_subtest, bin) > 0 Then
                 DrawLine(gr, data)
                 pos_rel += 1
             End If
@@ -717,11 +717,11 @@ Module view
             pos_rel = 0
             resetDibuja = True
 
-            Dim nada As Integer = current_test
+            Dim color_slot As Integer = current_test
             ' With MultiSpeedColour each subtest takes the next colour slot after the test's own.
-            If MultiSpeedColour Then nada += (curr_subtest - 1)
-            pr = New Pen(ColorTranslator.FromOle(ColorCanal(nada, 0)), grosor)
-            pa = New Pen(ColorTranslator.FromOle(ColorCanal(nada, 1)), grosor)
+            If MultiSpeedColour Then color_slot += (curr_subtest - 1)
+            pr = New Pen(ColorTranslator.FromOle(ColorCanal(color_slot, 0)), grosor)
+            pa = New Pen(ColorTranslator.FromOle(ColorCanal(color_slot, 1)), grosor)
 
         End If
 

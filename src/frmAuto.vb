@@ -11,7 +11,7 @@ Public Class frmAuto
         InitializeComponent()
     End Sub
 
-    Private Sub frmCom_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmAuto_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         inicio()
     End Sub
 

@@ -132,11 +132,11 @@ Friend Class frmData
             .Rows.Clear()
             For i = 0 To MAX_SUBTESTS
                 ' A negative speed marks the end of the stored sequence, with at most 26 entries.
-                If test_seq_(i).speed < 0 Then Exit For
+                If test_seq(i).speed < 0 Then Exit For
                 .Rows.Add()
-                .Rows(i).Cells(0).Value = test_seq_(i).speed
-                .Rows(i).Cells(1).Value = test_seq_(i).wait_cycles
-                .Rows(i).Cells(2).Value = test_seq_(i).record_cycles
+                .Rows(i).Cells(0).Value = test_seq(i).speed
+                .Rows(i).Cells(1).Value = test_seq(i).wait_cycles
+                .Rows(i).Cells(2).Value = test_seq(i).record_cycles
             Next i
         End With
 

@@ -142,10 +142,10 @@ Public Class frmRunning
         ' At most 26 steps (0 to 25) are listed; a negative speed marks the end of the sequence.
         For i As Short = 0 To MAX_SUBTESTS
 
-            If test_seq_(i).speed < 0 Then Exit For
-            lst.Items.Add(test_seq_(i).speed)
-            lst.Items.Item(lst.Items.Count - 1).SubItems.Add(test_seq_(i).wait_cycles)
-            lst.Items.Item(lst.Items.Count - 1).SubItems.Add(test_seq_(i).record_cycles)
+            If test_seq(i).speed < 0 Then Exit For
+            lst.Items.Add(test_seq(i).speed)
+            lst.Items.Item(lst.Items.Count - 1).SubItems.Add(test_seq(i).wait_cycles)
+            lst.Items.Item(lst.Items.Count - 1).SubItems.Add(test_seq(i).record_cycles)
 
         Next
 

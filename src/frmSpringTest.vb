@@ -120,10 +120,10 @@ Public Class frmSpringTest
 
             End If
         Else
-            Dim cOffset As Single = ch_value(CHPOS_F)
-            Dim cSlope As Single = ch_value(CHCELL_F)
+            Dim posf As Single = ch_value(CHPOS_F)
+            Dim force As Single = ch_value(CHCELL_F)
          
-            graph.CheckMaxs(cOffset, cSlope)
+            graph.CheckMaxs(posf, force)
         
             If NewLap Then
                 loop_spring_test += 1
@@ -141,13 +141,13 @@ Public Class frmSpringTest
     End Sub
     ''' <summary>
     ''' Least-squares fit of column 4 on column 3 over rows inicio to final-1, giving a = slope and
-    ''' b = intercept. When nor &lt;= 0, a and b are left unchanged.
+    ''' b = intercept. When n &lt;= 0, a and b are left unchanged.
     ''' </summary>
     Private Sub Regresion(ByVal inicio As Integer, ByVal final As Integer, ByRef a As Single, ByRef b As Single)
         Dim i As Integer
 
-        Dim demon As Double
-        Dim nor As Integer
+        Dim den As Double
+        Dim n As Integer
         Dim minx As Single
         Dim maxx As Single
         Dim sumx As Double
@@ -158,9 +158,9 @@ Public Class frmSpringTest
         Dim vx As Single
         Dim vy As Single
 
-        nor = final - inicio
+        n = final - inicio
 
-        If nor <= 0 Then Exit Sub
+        If n <= 0 Then Exit Sub
 
         minx = at.channels(inicio, CHPOS_F)
 
@@ -182,11 +182,11 @@ Public Class frmSpringTest
         Next
 
 
-        ' Example: x = 1,2,3 and y = 2,4,6 give demon = 3*14-36 = 6, a = (84-72)/6 = 2 and b = 0.
-        demon = nor * sumx2 - sumx * sumx
-        If demon <> 0 Then
+        ' Example: x = 1,2,3 and y = 2,4,6 give den = 3*14-36 = 6, a = (84-72)/6 = 2 and b = 0.
+        den = n * sumx2 - sumx * sumx
+        If den <> 0 Then
 
-            a = (nor * sumxy - sumx * sumy) / demon
+            a = (n * sumxy - sumx * sumy) / den
         Else
             ' If every x is equal the denominator is zero, so the slope is forced to a large fixed
             ' value.
@@ -194,7 +194,7 @@ Public Class frmSpringTest
         End If
 
 
-        b = (sumy - (a * sumx)) / nor
+        b = (sumy - (a * sumx)) / n
 
     End Sub
 

@@ -860,13 +860,13 @@ fin:
             report_type = Val(GetSetting(app_name, "main", "report_type", "1"))
             ' The mode is stored by name. An unknown name leaves modo and the option buttons as
             ' they were.
-            Dim xx As String = GetSetting(app_name, "main", "optionx", "FP")
-            If xx = "FP" Then .optX_FP.Checked = True : modo = mode.FP
-            If xx = "FVP" Then .optX_FVP.Checked = True : modo = mode.FVP
-            If xx = "FV" Then .optX_FV.Checked = True : modo = mode.FV
-            If xx = "FPT" Then .optX_FPT.Checked = True : modo = mode.FPT
-            If xx = "FVT" Then .optX_FVT.Checked = True : modo = mode.FVT
-            If xx = "PFV" Then .optX_PFV.Checked = True : modo = mode.PFV
+            Dim optionx As String = GetSetting(app_name, "main", "optionx", "FP")
+            If optionx = "FP" Then .optX_FP.Checked = True : modo = mode.FP
+            If optionx = "FVP" Then .optX_FVP.Checked = True : modo = mode.FVP
+            If optionx = "FV" Then .optX_FV.Checked = True : modo = mode.FV
+            If optionx = "FPT" Then .optX_FPT.Checked = True : modo = mode.FPT
+            If optionx = "FVT" Then .optX_FVT.Checked = True : modo = mode.FVT
+            If optionx = "PFV" Then .optX_PFV.Checked = True : modo = mode.PFV
             .chkAverage.Checked = Not Val(GetSetting(app_name, "main", "average", 0)) = 0
             .chkWidth.Checked = Not Val(GetSetting(app_name, "main", "adjust", 0)) = 0
             .chkThermocouple.Checked = Not Val(GetSetting(app_name, "main", "show_temp", 0)) = 0

@@ -81,7 +81,7 @@ Module state_machine
     Private Const TIMEOUT_VALUE As Short = 5000
     Public enable_detect_estable_speed As Short = 1
 
-    Public test_seq_(MAX_SUBTESTS) As state_machine.TEST_STEP
+    Public test_seq(MAX_SUBTESTS) As state_machine.TEST_STEP
 
     Public Structure SAMPLE
         Public time As Double
@@ -359,7 +359,7 @@ Module state_machine
     End Sub
 
     Public Sub SetStep()
-        curr_step = test_seq_(at.curr_subtest)
+        curr_step = test_seq(at.curr_subtest)
         at.curr_lap = 0
 
         If curr_step.speed < 0.0F Then
@@ -670,15 +670,15 @@ MsgBoxStyle.Critical, "Port not found")
         ' At most MAX_SUBTESTS entries fit, because one more slot holds the terminator.
         While t <> ""
             tmp = parse(t, ";")
-            test_seq_(i).speed = CSng(Val(parse(tmp, ",")))
-            test_seq_(i).wait_cycles = CInt(Val(parse(tmp, ",")))
-            test_seq_(i).record_cycles = CInt(Val(tmp))
+            test_seq(i).speed = CSng(Val(parse(tmp, ",")))
+            test_seq(i).wait_cycles = CInt(Val(parse(tmp, ",")))
+            test_seq(i).record_cycles = CInt(Val(tmp))
             i = i + 1
         End While
 
         ' A negative speed marks the end of the sequence. SetStep ends the test when it reaches
         ' it.
-        test_seq_(i).speed = -1
+        test_seq(i).speed = -1
     End Sub
 
     Public Sub ReadFifo()

@@ -297,9 +297,9 @@ Public Class RunTests
         Ui.Run(Sub()
                    test_seq_str = " 100, 1, 3; 200, 2, 4;"
                    LoadTestSeqToArray()
-                   Assert.Equal({100.0F, 200.0F, -1.0F}, {test_seq_(0).speed, test_seq_(1).speed, test_seq_(2).speed})
-                   Assert.Equal({1, 2}, {test_seq_(0).wait_cycles, test_seq_(1).wait_cycles})
-                   Assert.Equal({3, 4}, {test_seq_(0).record_cycles, test_seq_(1).record_cycles})
+                   Assert.Equal({100.0F, 200.0F, -1.0F}, {test_seq(0).speed, test_seq(1).speed, test_seq(2).speed})
+                   Assert.Equal({1, 2}, {test_seq(0).wait_cycles, test_seq(1).wait_cycles})
+                   Assert.Equal({3, 4}, {test_seq(0).record_cycles, test_seq(1).record_cycles})
                End Sub)
     End Sub
 
