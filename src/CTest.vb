@@ -657,7 +657,6 @@ Public Class CTest
         current_test = total_tests
         Dim myFile = New System.IO.StreamReader(filename)
 
-        Dim s0 As String
         If LCase(Right(nombre, 4)) = ".csv" Then nombre = Left(nombre, Len(nombre) - 4)
         m = AddTest(UCase(nombre))
         frmMain.cargando = True
@@ -665,7 +664,7 @@ Public Class CTest
         at.pos_rel = 0
         at.counter = 0
         ' An index of -1 means the column is absent and never matches.
-        s0 = 0 : pa = -1 : pb = -1 : pd = -1 : pe = -1 : pc = -1
+        pa = -1 : pb = -1 : pd = -1 : pe = -1 : pc = -1
         Dim s_p As Integer = 0
         linea = myFile.ReadLine()
         leido = linea : leido = leido.Replace(" ", "")
@@ -805,7 +804,6 @@ Public Class CTest
     '| 2.1: Main block  - ext: shkx  - BINARY
     '|
     Public Sub SaveTestFile()
-        Dim channel_num As Short
         Dim i As Long
         Dim row As DataGridViewRow
         Dim j As Short
@@ -842,15 +840,13 @@ Public Class CTest
         ' 3. save raw values for every channel
 
         FilePut(1, "#")
-        channel_num = 0
         ' Channels are written one full column at a time, the order LoadTest reads. The sample
         ' count comes from the grid length cell.
         For j = 0 To number_of_channels - 1
             test_length = row.Cells("length").Value
             For i = 0 To test_length - 1
-                FilePut(1, channels(i, channel_num))
+                FilePut(1, channels(i, j))
             Next i
-            channel_num += 1
         Next j
         row.Cells("changed").Value = ""
 
@@ -863,7 +859,6 @@ cannot_overwrite:
     End Sub
 
     Public Sub SaveTestFile_MULTI()
-        Dim channel_num As Short
         Dim i As Long
         Dim row As DataGridViewRow
         Dim j As Short
@@ -901,13 +896,11 @@ cannot_overwrite:
             current_test = test_count
             GetTest()
 
-            channel_num = 0
             For j = 0 To CH_COUNT_FILE - 1
                 test_length = row.Cells("length").Value
                 For i = 0 To test_length - 1
-                    FilePut(1, at.channels(i, channel_num))
+                    FilePut(1, at.channels(i, j))
                 Next i
-                channel_num += 1
             Next j
         Next test_count
         frmMain.estado.Panels(2).Text = msg(80)
@@ -1368,8 +1361,6 @@ cannot_overwrite:
             If -f > pfv_force_min(curr_subtest) Then pfv_force_min(curr_subtest) = -f
             If temp > pfv_temp(curr_subtest) Then pfv_temp(curr_subtest) = temp
         End If
-
-        If Math.Abs(force) > 100 Then force = force
         ' Samples are stored only from ST_TEST_START onward, so this relies on the order of
         ' the ST_REC values. counter and pos_rel advance only when a sample is stored.
         If state_machine.status_record >= state_machine.ST_REC.ST_TEST_START Then
@@ -1444,7 +1435,6 @@ cannot_overwrite:
         ' Uses the curr_subtest and curr_lap fields as loop variables, so they keep their
         ' final values. A negative lap value ends each row.
         For curr_subtest = 0 To number_of_subtests
-            s = ""
             s = "ST " & CStr(curr_subtest) & ": "
             For curr_lap = 0 To MAX_LAPS
                 lap = st_laps(curr_subtest, curr_lap)
@@ -1585,8 +1575,6 @@ cannot_overwrite:
                         ProcessPeaksFile(fill_temp, fill_value)
                     Case "type"
                         m.Cells("type").Value = fill_value
-                        If Val(fill_value) = 1 Then
-                        End If
                     Case "chcount"
                         number_of_channels = CInt(Val(fill_value))
                     Case "comments"
@@ -1715,7 +1703,6 @@ cannot_overwrite:
         StoreMarks(0)
         curr_test_turns = st_turns(curr_subtest)
         ' Here: initialize the first values of filter vectors  (skip noise)
-        counter = 1
         counter = 20
         Dim position As Single = channels(counter, CHPOS_F)
         ' set saved value before search true start
@@ -1733,7 +1720,6 @@ cannot_overwrite:
 
         Do While counter < test_length
             old_DataAnalysis()
-            If counter > last_counter + 1 Then counter = counter
             last_counter = counter
         Loop
         AnalizarSpringComp()
@@ -1794,8 +1780,6 @@ cannot_overwrite:
         'speed=(Position-prev_position)/(1/sample_freq)
         curr_position = position - test_center
         speed = -(curr_position - prev_position) / DT
-        If test_processed = 0 Then
-        End If
         prev_position = curr_position
         last_force = force
 

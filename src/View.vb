@@ -55,14 +55,7 @@ Module view
     Public Sub DrawAll(ByRef im As Image, Optional ByVal solo_ensayo_numero As Integer = -1)
         Dim fnt As Font
         Dim gr As Graphics
-        Dim t1 As Single
-        Dim sf As StringFormat
         Dim im2 As Image
-
-        t1 = Microsoft.VisualBasic.DateAndTime.Timer
-
-        sf = New StringFormat
-        sf.Alignment = StringAlignment.Far
 
         If CheckBitmap(frmMain.graph, im) = False Then Exit Sub
         ' im2 starts as Nothing, so graph2 gets a new bitmap on every redraw.
@@ -127,7 +120,6 @@ Module view
     End Sub
     Private Sub DrawScaleX(ByVal im As Image, ByVal fnt As Font, ByVal thermocouple As Boolean)
 
-        Dim sf As StringFormat = New StringFormat
         Dim br As SolidBrush = New SolidBrush(ColorTranslator.FromOle(dotLines_Color))
         Dim oy As Integer = view.oy
         Dim ax As Integer = view.ax
@@ -160,9 +152,6 @@ Module view
             vel = 0
             If modo = mode.FVP Then pright = ax - ox
             For x = pleft To pright Step delta
-
-                Dim gx As Integer = GetX(vel)
-                If thermocouple Then gx = GetX_temp(vel)
 
                 gr.DrawLine(pv, x + mleft, 0, x + mleft, im.Height)
                 gr.DrawString(myFormat(vel, dec_speed), fnt, br, x + mleft, oy)
@@ -444,8 +433,6 @@ Module view
 
     End Function
     Public Sub DrawGraphs(ByVal im As Image, ByVal gr As Graphics, Optional ByVal solo_ensayo_numero As Integer = -1)
-        Dim xx As Double = Microsoft.VisualBasic.DateAndTime.Timer
-
         InitAllTests()
         total_tests = frmMain.grd.RowCount
         If total_tests = 0 Then HideCursor()
@@ -539,10 +526,6 @@ Module view
             DrawTempChannel(frmMain.graph2.Image)
 
             If draw_spring_line Then
-                Dim c As Boolean
-                c = frmMain.cargando
-                frmMain.cargando = True
-                frmMain.cargando = c
                 DrawSpringLine(gr)
             End If
             draw_spring_line = False
@@ -556,13 +539,12 @@ Module view
         Dim line_origin, line_end As Integer
         Dim line_y0, line_y1 As Integer
 
-        Dim fmin, fmax, posmax As Single
+        Dim fmin, fmax As Single
 
         If frmMain.chkCompensate.Checked Then
         Else
             line_origin = ToUserUnits(at.min_pos, UT.VEL) * scaleX
             line_end = ToUserUnits(at.MaxPosT, UT.VEL) * scaleX
-            posmax = ToSystemUnits(at.MaxPosT, UT.POS) + at.test_center
             fmin = at.spring_offset + at.spring_slope * at.min_pos
             fmax = at.spring_offset + at.spring_slope * at.MaxPosT
             If comp_spring = 0 Then
@@ -621,9 +603,6 @@ Module view
 
     Private Sub DrawPeakForceVelocityGraph(ByVal gr As Graphics)
         Dim data As state_machine.SAMPLE
-        Dim my_first_point As Integer
-
-        my_first_point = IIf(show_zero_point_PFV, 1, 2)
 
         at = cTests.Item(current_test + 1)
         pr = New Pen(ColorTranslator.FromOle(ColorCanal(current_test, 0)), 2)
@@ -695,9 +674,6 @@ Module view
     End Sub
 
     Private Sub DrawSample(ByVal im As Image, ByVal gr As Graphics)
-        Static first_point As Boolean = False
-
-        Dim first_pos As Boolean
         Dim data As state_machine.SAMPLE
 
         ' Subtest boundaries come from st_positions, and only the first 25 entries are checked.
@@ -759,8 +735,6 @@ Module view
         counter += 1
         pos += 1
         pos_rel += 1
-
-        If first_pos Then pos = 1
         ' Each drawn sample moves the time axis by 1 ms. Marker samples skipped above do not
         ' advance it.
         time_val += DT

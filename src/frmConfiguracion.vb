@@ -187,7 +187,6 @@ Friend Class frmConfiguracion
 	' Valida las teclas ESCAPE y RETURN del formulario
 	Private Sub frmConfiguracion_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
-		Dim Shift As Short = eventArgs.KeyData \ &H10000
 		
 		If KeyCode = System.Windows.Forms.Keys.Escape Then
 			StopMachine()

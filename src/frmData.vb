@@ -226,12 +226,9 @@ Friend Class frmData
     End Sub
     Private Sub frmData_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
-        Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         If KeyCode = System.Windows.Forms.Keys.Escape Then Me.Close()
         If KeyCode = System.Windows.Forms.Keys.F5 Then Call cmdEmpezar_Click(cmdEmpezar, New System.EventArgs())
-        If KeyCode = System.Windows.Forms.Keys.Enter Then
-        End If
 
     End Sub
 

@@ -89,7 +89,7 @@ Public Class frmLoadCell
     End Sub
 
     Private Sub frmLoadCell_KeyDown(ByVal eventSender As Object, ByVal eventArgs As KeyEventArgs) Handles Me.KeyDown
-        Dim KeyCode As Short = eventArgs.KeyCode, Shift As Short = eventArgs.KeyData \ &H10000
+        Dim KeyCode As Short = eventArgs.KeyCode
         If KeyCode = Keys.Escape Then
             Me.Close()
         End If

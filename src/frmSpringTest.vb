@@ -6,7 +6,6 @@ Public Class frmSpringTest
 
     Dim spring_counter As Integer
     Dim SPRING_TEST_MAX_LENGTH As Integer = SAMPLES_PER_SECOND * 16
-    Dim SPRING_TEST_CHANNELS As Integer = 1
     Dim loop_spring_test As Short
     Dim graph As New CustomFP
 
@@ -45,7 +44,6 @@ Public Class frmSpringTest
 
     Private Sub frmSpringTest_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim KeyCode As Short = e.KeyCode
-        Dim Shift As Short = e.KeyData \ &H10000
 
         If KeyCode = Keys.Escape Then
             Close()
@@ -103,12 +101,6 @@ Public Class frmSpringTest
     End Sub
     Public Sub addSample(ByRef cont As Long)
 
-        Static filt_size As Double = filter_size
-        Static minx_ar(50) As Double
-        Static maxx_ar(50) As Double
-        Static sumx As Double
-        Static sumy As Double
-        Static sumxy As Double
         Static OverflowWarning As Boolean = False
 
         ' Samples past the buffer limit are ignored. The static flag shows the warning only once

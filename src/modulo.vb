@@ -563,8 +563,6 @@ fin:
         Dim lsb As Short
         Dim msb As Short
         Dim chk As Short
-        ' This local msg hides the module-level msg() translation array inside this routine.
-        Dim msg As String
         ' Nothing is sent while frmMain is loading settings, and nothing when serie is False.
         If frmMain.cargando Then Exit Sub
         If serie Then
@@ -575,17 +573,10 @@ fin:
             chk = key Xor lsb Xor msb
 
 
-            msg = Chr(key)
-            COMM_Output(msg)
-
-            msg = Chr(lsb)
-            COMM_Output(msg)
-
-            msg = Chr(msb)
-            COMM_Output(msg)
-
-            msg = Chr(chk)
-            COMM_Output(msg)
+            COMM_Output(Chr(key))
+            COMM_Output(Chr(lsb))
+            COMM_Output(Chr(msb))
+            COMM_Output(Chr(chk))
 
         End If
     End Sub
@@ -1040,7 +1031,7 @@ fin:
             SaveSetting(app_name, "main", "spring_test_date", spring_test_date.ToString)
 
 
-            For Each c In ShockAnalyzer.frmMain.grd.Columns
+            For Each c In .grd.Columns
                 SaveSetting(app_name, "columns", c.Name, IIf(c.Visible, c.Width, 0))
             Next
 

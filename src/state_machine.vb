@@ -399,9 +399,8 @@ Module state_machine
         fifo(temp_ptr) = newValue
         temp_ptr = temp_ptr + 1
         If temp_ptr >= MAX_FIFO Then temp_ptr = 0
-        temp_sum = temp_sum - CDbl(first) + CDbl(newValue)
-        Dim retval As Single = temp_sum / MAX_FIFO
-        Return retval
+        temp_sum = temp_sum - first + newValue
+        Return temp_sum / MAX_FIFO
     End Function
 
     Private Sub ProcessSample()
