@@ -153,7 +153,7 @@ Public Class CTest
         Else
             Dim tmp As Single
             While s1 <> ""
-                tmp = CSng(Val(parse(s1, ";")))
+                tmp = Val(parse(s1, ";"))
                 Select Case s0
                     Case "maxspeedt"
                         pfv_speed_max(pos) = tmp
@@ -178,7 +178,7 @@ Public Class CTest
         Dim pos As Short = 0
         ' Reads at most 25 subtest lap counts.
         While s1 <> "" And pos < MAX_SUBTESTS
-            st_turns(pos) = CInt(Val(parse(s1, ";")))
+            st_turns(pos) = Val(parse(s1, ";"))
             pos += 1
         End While
     End Sub
@@ -188,7 +188,7 @@ Public Class CTest
     ''' </summary>
     Protected Sub ProcessAverageSTfileData(s1 As String)
         Dim s0 As String
-        curr_subtest = CInt(Val(parse(s1, ":")))
+        curr_subtest = Val(parse(s1, ":"))
         Dim count As Short = 0
         While s1 <> "" And count < MAX_INTERP
             s0 = parse(s1, ")")
@@ -198,9 +198,9 @@ Public Class CTest
             ' After splitting on ")", each chunk after the first starts with the ";" that
             ' followed the previous point.
             If Left(s0, 1) = ";" Then s0 = Mid(s0, 2)
-            mPos(curr_subtest, count) = CSng(Val(parse(s0, ";")))
-            mSpeed(curr_subtest, count) = CSng(Val(parse(s0, ";")))
-            mForce(curr_subtest, count) = CSng(Val(parse(s0, ";")))
+            mPos(curr_subtest, count) = Val(parse(s0, ";"))
+            mSpeed(curr_subtest, count) = Val(parse(s0, ";"))
+            mForce(curr_subtest, count) = Val(parse(s0, ";"))
             ' Stored values are already averages, so a count of 1 makes GetAveragedData return
             ' them unchanged.
             vueltas_pos(curr_subtest, count) = 1
@@ -248,8 +248,8 @@ Public Class CTest
         s = s & "name=" & r.Cells("name").Value & vbCrLf
         s = s & "type=" & r.Cells("type").Value & vbCrLf
         s = s & "length=" & r.Cells("length").Value & vbCrLf
-        s &= "chcount=" & CStr(number_of_channels) & vbCrLf
-        s &= "subtests=" & CStr(number_of_subtests) & vbCrLf
+        s &= "chcount=" & number_of_channels & vbCrLf
+        s &= "subtests=" & number_of_subtests & vbCrLf
         s = s & "multi=" & r.Cells("multi").Value & vbCrLf
         s = s & "target_speeds=" & r.Cells("target_speeds").Value & vbCrLf
         s = s & "max_time=" & r.Cells("Time").Value & vbCrLf
@@ -277,7 +277,7 @@ Public Class CTest
         s &= "subtests_positions="
         ' Writes number_of_subtests + 1 entries, the count LoadTest expects.
         For f As Integer = 0 To number_of_subtests
-            s &= CStr(st_positions(f)) & ";"
+            s &= st_positions(f) & ";"
         Next f
         s &= vbCrLf
         Return s
@@ -316,7 +316,7 @@ Public Class CTest
         target_speeds = new_target_speeds
         r.Cells("target_speeds").Value = new_target_speeds
         frmMain.cargando = False
-        frmMain.estado.Panels(0).Text = CStr(total_tests) & " cTests"
+        frmMain.estado.Panels(0).Text = total_tests & " cTests"
         Return r
     End Function
 
@@ -699,19 +699,19 @@ Public Class CTest
                 Select Case pos
 
                     Case pd
-                        channels(channel_num, CHTMP) = CSng(Val(leido))
+                        channels(channel_num, CHTMP) = Val(leido)
 
                     Case pa
-                        channels(channel_num, CHPOS) = CSng(Val(leido))
+                        channels(channel_num, CHPOS) = Val(leido)
                     Case pb
-                        channels(channel_num, CHCELL) = CSng(Val(leido) - s_p)
+                        channels(channel_num, CHCELL) = Val(leido) - s_p
                     Case pe
                         leido = leido.Replace(",", ";")
                         ' Commas become ";" to match the stored multi format. The last row's
                         ' value is the one kept.
                         m.Cells("multi").Value = leido
                     Case pc
-                        s_p = CInt(Val(leido))
+                        s_p = Val(leido)
                         channels(channel_num, CHCELL) = channels(channel_num, CHCELL) - s_p
                 End Select
                 leido = param
@@ -733,7 +733,7 @@ Public Class CTest
         ' subtests.
         While s2 <> ""
             subt += 1
-            cellc.Items.Add(CStr(subt) & ": " & parse(s2, ";"))
+            cellc.Items.Add(subt & ": " & parse(s2, ";"))
         End While
         If cellc.Items.Count > 0 Then
             cellc.Value = "All"
@@ -1435,11 +1435,11 @@ cannot_overwrite:
         ' Uses the curr_subtest and curr_lap fields as loop variables, so they keep their
         ' final values. A negative lap value ends each row.
         For curr_subtest = 0 To number_of_subtests
-            s = "ST " & CStr(curr_subtest) & ": "
+            s = "ST " & curr_subtest & ": "
             For curr_lap = 0 To MAX_LAPS
                 lap = st_laps(curr_subtest, curr_lap)
                 If lap < 0 Then Exit For
-                s = s & CStr(lap) & ", "
+                s = s & lap & ", "
             Next curr_lap
         Next curr_subtest
     End Sub
@@ -1576,7 +1576,7 @@ cannot_overwrite:
                     Case "type"
                         m.Cells("type").Value = fill_value
                     Case "chcount"
-                        number_of_channels = CInt(Val(fill_value))
+                        number_of_channels = Val(fill_value)
                     Case "comments"
                         m.Cells("comments").Value = Replace(fill_value, "|", vbCrLf)
                     Case "datetime"
@@ -1603,7 +1603,7 @@ cannot_overwrite:
                         m.Cells("center").Value = fill_value
                         test_center = Val(fill_value)
                     Case "subtests"
-                        number_of_subtests = CInt(Val(fill_value))
+                        number_of_subtests = Val(fill_value)
                         If number_of_subtests > MAX_SUBTESTS Then number_of_subtests = MAX_SUBTESTS
                         ' A subtests line marks the file as already analyzed. Filtering and
                         ' old_AnalyzeTest are then skipped, and the stored filtered channels
@@ -1614,7 +1614,7 @@ cannot_overwrite:
                         ' number_of_subtests + 1 entries, the same count GetHeaderBlock
                         ' writes.
                         For j As Integer = 0 To number_of_subtests
-                            st_positions(j) = CInt(Val(parse(fill_value, ";")))
+                            st_positions(j) = Val(parse(fill_value, ";"))
                         Next j
                     Case "average_st"
                         ProcessAverageSTfileData(fill_value)
@@ -1865,10 +1865,10 @@ cannot_overwrite:
         Dim row As DataGridViewRow
         'no target speed
         If target_speeds = "" Then
-            number_of_target_speeds = CInt(Int(maxSpeed / MIN_GAP) + 1)
+            number_of_target_speeds = Int(maxSpeed / MIN_GAP) + 1
             target_speeds = ""
-            For tps_count = CShort(1) To CShort(number_of_target_speeds)
-                target_speeds &= CStr(tps_count * MIN_GAP) & ";"
+            For tps_count = 1 To number_of_target_speeds
+                target_speeds &= tps_count * MIN_GAP & ";"
             Next tps_count
             row = frmMain.grd.Rows(current_test)
             row.Cells("target_speeds").Value = target_speeds
@@ -1885,7 +1885,7 @@ cannot_overwrite:
         target_speeds2 = target_speeds
         tps_count = 0
 
-        For st_count = 0 To CShort(number_of_target_speeds - 1)
+        For st_count = 0 To number_of_target_speeds - 1
             nxt_speed = Val(parse(target_speeds2, ";"))
 
             ' Moves to the first subtest whose peak speed is above the target, or to the last

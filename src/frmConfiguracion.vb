@@ -160,16 +160,16 @@ Friend Class frmConfiguracion
 		If optMaximum.Checked Then peak_max = PEAK_MAX_TYPE.PM_MAXIMUM
 		If optEvery.Checked Then peak_max = PEAK_MAX_TYPE.PM_TURN
 		
-		apaisado = CShort(chkApaisado.CheckState)
-		print_temperature = CShort(chkTemperature.CheckState)
+		apaisado = chkApaisado.CheckState
+		print_temperature = chkTemperature.CheckState
 		tabla = 0
-		color_print = CShort(chkprint_colors.CheckState)
+		color_print = chkprint_colors.CheckState
 		maxLengthTime = Val(txtMaxLength.Text)
 		' An empty or zero entry becomes the 30-second minimum.
 		If maxLengthTime < 30 Then
 			maxLengthTime = 30
 		End If
-		autosave = CShort(chkAutoSave.CheckState)
+		autosave = chkAutoSave.CheckState
 		
 		thickness = Val(txtThickness.Text)
 		vfd_maxspeed_ms = Val(txtMaxRPM.Text)

@@ -102,7 +102,7 @@ Public Class frmLoadCell
     End Sub
 
     Private Sub lblFactor_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles lblFactor.Validated
-        ch_scale(1) = CSng(Val(lblFactor.Text))
+        ch_scale(1) = Val(lblFactor.Text)
         SendCommand(CMD_LC_SCALE, CLng(Val(lblFactor.Text) * 65536))
         SetDataScales()
     End Sub

@@ -103,11 +103,11 @@ Module state_machine
 
         ' Timer restarts at midnight. A value far below the stored one resets the reference
         ' instead of blocking every call.
-        If (DateAndTime.Timer < ultimo_ensayo - 100) Then ultimo_ensayo = CSng(DateAndTime.Timer) 'Midnight
+        If (DateAndTime.Timer < ultimo_ensayo - 100) Then ultimo_ensayo = DateAndTime.Timer 'Midnight
         ' Presses less than 0.4 s apart are ignored.
         If (DateAndTime.Timer < ultimo_ensayo + 0.4) Then Exit Sub 'Too fast consecutive calls
 
-        ultimo_ensayo = CSng(DateAndTime.Timer)
+        ultimo_ensayo = DateAndTime.Timer
         ' The question about a missing device is asked only once per run.
         Static ya_pregunto As Boolean
 
@@ -139,7 +139,7 @@ Module state_machine
             test_sensor_length = sensor_length
             NextFileName()
 
-            ultimo_ensayo = CSng(DateAndTime.Timer)
+            ultimo_ensayo = DateAndTime.Timer
 
             frmMain.estado.Panels(2).Text = msg(96)
 
@@ -163,7 +163,7 @@ Module state_machine
             eco = True
             conectado = 1
             frmMain.UpdateConnectionImg(1)
-            version = CSng(Val(Mid(texto, 6, 3)))
+            version = Val(Mid(texto, 6, 3))
         End If
     End Sub
 
@@ -342,7 +342,7 @@ Module state_machine
         If speed_counter > 1.0F Then
             ' speed_counter counts samples since the last lap, at 1 ms per sample. Example: 500
             ' samples is 0.5 s per cycle, or 120 RPM.
-            speed_RPM = CSng(60 / (speed_counter * DT))
+            speed_RPM = 60 / (speed_counter * DT)
         Else
             speed_RPM = 0
         End If
@@ -579,7 +579,7 @@ Module state_machine
                 conectado = 1
                 Call frmMain.UpdateConnectionImg(1)
                 ' The version is read from characters 6 to 8 of the reply.
-                version = CSng(Val(Mid(str_buff.ToString, 6, 3)))
+                version = Val(Mid(str_buff.ToString, 6, 3))
                 connection_timeout = TIMEOUT_VALUE
                 ya_aviso = False
             End If
@@ -669,9 +669,9 @@ MsgBoxStyle.Critical, "Port not found")
         ' At most MAX_SUBTESTS entries fit, because one more slot holds the terminator.
         While t <> ""
             tmp = parse(t, ";")
-            test_seq(i).speed = CSng(Val(parse(tmp, ",")))
-            test_seq(i).wait_cycles = CInt(Val(parse(tmp, ",")))
-            test_seq(i).record_cycles = CInt(Val(tmp))
+            test_seq(i).speed = Val(parse(tmp, ","))
+            test_seq(i).wait_cycles = Val(parse(tmp, ","))
+            test_seq(i).record_cycles = Val(tmp)
             i = i + 1
         End While
 
