@@ -25,13 +25,13 @@ Friend Class frmData
 
         relRPM.Text = "Speed"
         relRPM.Texto0 = "RPM"
-        relRPM.Texto1() = " " & msg(57) & " (" & str_force & ")"
+        relRPM.Texto1 = " " & msg(57) & " (" & str_force & ")"
         relRPM.Max = ch_max(0)
         speed_RPM = 0
         lblSpeedUnit.Text = str_speed
         lblForceUnit1.Text = str_force
         lblForceUnit2.Text = str_force
-        Me.lblSpeedUnit2.Text() = str_speed
+        Me.lblSpeedUnit2.Text = str_speed
         lblTempUnits.Text = str_temp
 
         lblForceUnits.Text = str_force
@@ -202,9 +202,9 @@ Friend Class frmData
         Me.lblFreq.Visible = True
         Me.txtSpeed.Visible = True
         lblSpeedUnit2.Visible = True
-        txtTestName.Text() = test_Name
+        txtTestName.Text = test_Name
         Me.cmdEmpezar.Text = (msg(64))
-        Me.chkBorrar.CheckState() = single_test
+        Me.chkBorrar.CheckState = single_test
         UpdateVariables()
     End Sub
 
@@ -652,8 +652,8 @@ Friend Class frmData
 
     Private Sub chkGenerateFilename_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkGenerateFilename.CheckedChanged
         ' The name box is read-only while the name is generated.
-        txtTestName.Enabled() = chkGenerateFilename.Checked = False
-        txtTestName.BackColor() = IIf(chkGenerateFilename.Checked, SystemColors.ButtonFace, SystemColors.Window)
+        txtTestName.Enabled = chkGenerateFilename.Checked = False
+        txtTestName.BackColor = IIf(chkGenerateFilename.Checked, SystemColors.ButtonFace, SystemColors.Window)
 
         SaveFeatures()
     End Sub
@@ -697,9 +697,9 @@ Friend Class frmData
             test_temp = True
             temp_cycles = 0
             txtCycles.BackColor = Color.Gray
-            txtCycles.Text() = 0
+            txtCycles.Text = 0
             btnTempTest.BackColor = Color.Red
-            btnTempTest.Text() = "Stop"
+            btnTempTest.Text = "Stop"
             SendCommand(CMD_PWM, 512)
 
         Else  'Apagar velocidad
@@ -716,15 +716,15 @@ Friend Class frmData
         If vel_test = True Then
             vel_test = False
             modulo.StopMachine()
-            cmdSpeedTest.Text() = "Test"
-            cmdSpeedTest.BackColor() = Color.Green
+            cmdSpeedTest.Text = "Test"
+            cmdSpeedTest.BackColor = Color.Green
         End If
 
         If test_temp Then
             test_temp = False
             modulo.StopMachine()
             btnTempTest.BackColor = Color.Green
-            btnTempTest.Text() = "Temp Test"
+            btnTempTest.Text = "Temp Test"
             txtCycles.BackColor = Color.Green
         End If
 
