@@ -121,8 +121,7 @@ Friend Class frmConfiguracion
 		
 		' A failed send is ignored, so the dialog still opens without a link.
 		Try
-			Dim respu As String = "&"
-			Call commsDLL.COMM_Output(respu)
+			COMM_Output("&")
 		Catch ex As Exception
 			
 		End Try
@@ -399,8 +398,7 @@ Friend Class frmConfiguracion
 		txtRPMConf.Visible = estado
 		
 		' "R" is sent when the speed boxes are shown and "S" when they are hidden.
-		Dim respu As String = IIf(estado, CMD_RUN, CMD_STOP)
-		Call commsDLL.COMM_Output(respu)
+		COMM_Output(IIf(estado, CMD_RUN, CMD_STOP))
 	End Sub
 	
 	Private Sub cmbIdioma_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbIdioma.SelectedIndexChanged

@@ -294,11 +294,11 @@ Module modulo
         Dim ctl As Control
         Dim c As Control
         Dim tag As String
-        Dim ToolTip As String
+        Dim tooltip_text As String
         Dim captions As New Collection
 
         tag = ""
-        ToolTip = ""
+        tooltip_text = ""
         'captura el caption desde el tag
         If f.Tag <> "" Then f.Text = msg(f.Tag)
         ' Breadth-first walk: each container found is queued, and item 1 is removed only after its
@@ -316,9 +316,9 @@ Module modulo
                     tag = msg(tag)
                     ' Translated entries have the form "text~tooltip". An empty part leaves the
                     ' control's current text or tooltip as it is.
-                    parse(tag, ToolTip, "~")
+                    parse(tag, tooltip_text, "~")
                     If tag <> "" Then ctl.Text = tag
-                    If ToolTip <> "" Then CObj(f).ToolTip.SetToolTip(ctl, ToolTip)
+                    If tooltip_text <> "" Then CObj(f).ToolTip.SetToolTip(ctl, tooltip_text)
                 End If
 sigctl:
                 On Error GoTo 0
@@ -452,10 +452,7 @@ fin:
     Public closed_loop As Boolean
     'constantes
     Public Const pi As Double = 3.14159265358979
-    ''' <summary>
-    ''' Evaluates to 10000.
-    ''' </summary>
-    Public Const MAX_VAL As Integer = 40000 * 0.25
+    Public Const MAX_VAL As Integer = 10000
     Public Const MAX_FILTER As Integer = 20
     Public Const MIN_FORCE_PK As Single = 2.0
 
