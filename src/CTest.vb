@@ -1720,7 +1720,6 @@ cannot_overwrite:
 
         Do While counter < test_length
             old_DataAnalysis()
-            last_counter = counter
         Loop
         AnalizarSpringComp()
         UpdateMaxStrings()
@@ -1739,7 +1738,7 @@ cannot_overwrite:
     '|          DATA ANALYSIS OFFLINE
     '|
     '+
-    Dim last_counter As Long, prev_mark_pos As Long, prev_position As Double, mean_t_laps As Long, last_force As Double
+    Dim prev_mark_pos As Long, prev_position As Double, mean_t_laps As Long
     Dim dirty_speed As Boolean
     Dim curr_position As Double
     ''' <summary>
@@ -1781,7 +1780,6 @@ cannot_overwrite:
         curr_position = position - test_center
         speed = -(curr_position - prev_position) / DT
         prev_position = curr_position
-        last_force = force
 
         If test_processed = 0 Then
             If curr_position > MaxPosT Then MaxPosT = curr_position
