@@ -20,7 +20,7 @@ Module view
     Public Sub ReDrawAll()
 
         ' The spring line applies only to position mode, width only to the speed modes, and
-        ' averaging to modes 0 to 2.
+        ' averaging to FP, FVP and FV.
         frmMain.chkSpring.Enabled = (modo = mode.FP)
         frmMain.chkWidth.Enabled = (modo = mode.FV) Or (modo = mode.FVP)
         frmMain.chkAverage.Enabled = (modo = mode.FP) Or (modo = mode.FV) Or (modo = mode.FVP)
@@ -311,7 +311,7 @@ Module view
     End Sub
 
     Private Function should_I_do_Average() As Boolean
-        ' Time modes 3 and 4 are never averaged.
+        ' The time modes FPT and FVT are never averaged.
         should_I_do_Average = (Average Or AverageLoops()) And modo <> mode.FPT And modo <> mode.FVT
     End Function
     Public Sub CalcScales()
@@ -443,7 +443,7 @@ Module view
             current_test = 0
         End If
 
-        ' Mode 5 draws every row ticked in the "view" column and skips the normal traces.
+        ' PFV draws every row ticked in the "view" column and skips the normal traces.
         If modo = mode.PFV Then
             current_test = 0
             While current_test < total_tests
@@ -643,7 +643,7 @@ Module view
 
             data.speed = at.pfv_speed_min(curr_turn)
             ' Compression peaks are negated so they plot below the axis. GetXvalue takes the
-            ' absolute speed in mode 5, so both curves share the positive x side.
+            ' absolute speed in PFV, so both curves share the positive x side.
             data.force = -at.GetPeakForce(curr_turn, 0)
             DrawLine(gr, data, at.number_of_subtests)
         Next
@@ -762,7 +762,7 @@ Module view
 
         Dim yv, previous_yv As Long
         yv = GetY_force(s.force)
-        ' This is the second trace on the right axis: position in mode 3, speed otherwise, scaled
+        ' This is the second trace on the right axis: position in FPT, speed otherwise, scaled
         ' by scale_pos.
         previous_yv = oy - (IIf((modo = mode.FPT), s.posf, s.speed) * scale_pos)
 
