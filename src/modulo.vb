@@ -458,7 +458,6 @@ fin:
 
     Public Const MIN_SPEED_PK As Single = 0.01
     Private Const MAX_PCT As Double = 0.05
-    Public Const VFD_MIN_SPEED As Single = 100.0
     Public Const INI_THRESHOLD As Integer = 5
     ''' <summary>
     ''' These are the key bytes that open a SendCommand frame.
